@@ -1,0 +1,86 @@
+Imports System.IO
+Imports System.Reflection
+
+' Helpers shared by the tests: the folder the programs run from, a message pump for the forms'
+' timers, the forms' private members, and the modal dialogs the forms open.
+Public Module TestSupport
+
+    ' The programs read their settings beside the running program: here, beside the test runner.
+    Public Function ProgramFolder() As String
+        Return Application.StartupPath
+    End Function
+
+    ' Writes a settings file into the program folder
+    Public Sub WriteSettings(ByVal fileName As String, ByVal xml As String)
+        File.WriteAllText(Path.Combine(ProgramFolder, fileName), xml)
+    End Sub
+
+    ' Deletes settings files written by a test
+    Public Sub DeleteSettings(ByVal ParamArray fileNames() As String)
+        For Each fileName As String In fileNames
+            File.Delete(Path.Combine(ProgramFolder, fileName))
+        Next
+    End Sub
+
+    ' Runs the message loop until the condition holds or the time runs out; returns the condition
+    Public Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal milliseconds As Integer = 5000) As Boolean
+        Dim until As Date = Now.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(10)
+        Loop While Now < until
+        Return condition()
+    End Function
+
+    ' Runs the message loop for a while
+    Public Sub Pump(ByVal milliseconds As Integer)
+        PumpUntil(Function() False, milliseconds)
+    End Sub
+
+    ' A private field or property of an object
+    Public Function GetMember(ByVal target As Object, ByVal name As String) As Object
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim field As FieldInfo = target.GetType.GetField(name, flags)
+        If field IsNot Nothing Then Return field.GetValue(target)
+        Return target.GetType.GetProperty(name, flags).GetValue(target, Nothing)
+    End Function
+
+    ' Calls a private method of an object
+    Public Function CallMember(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+        Return target.GetType.GetMethod(name, flags).Invoke(target, args)
+    End Function
+
+    ' Runs the action; each modal dialog that opens meanwhile is answered with the result
+    ' and closed. Returns the text each dialog showed (a message box's message, or a form's title).
+    Public Function AnswerDialogs(ByVal action As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
+        Dim seen As New List(Of String)
+        Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim watcher As New Timer With {.Interval = 100}
+        AddHandler watcher.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                         If Not before.Contains(f) AndAlso f.Modal Then
+                                             seen.Add(DialogText(f))
+                                             f.DialogResult = result
+                                         End If
+                                     Next
+                                 End Sub
+        watcher.Start()
+        Try
+            action()
+        Finally
+            watcher.Stop()
+            watcher.Dispose()
+        End Try
+        Return seen
+    End Function
+
+    Private Function DialogText(ByVal f As Form) As String
+        ' Mono's message box keeps its message in a private field
+        Dim message As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If message IsNot Nothing Then Return CStr(message.GetValue(f))
+        Return f.Text
+    End Function
+
+End Module
