@@ -45,7 +45,6 @@ Partial Class Main
         Me.listActions.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listActions.ForeColor = System.Drawing.Color.Black
         Me.listActions.FormattingEnabled = True
-        Me.listActions.ItemHeight = 25
         Me.listActions.Location = New System.Drawing.Point(4, 5)
         Me.listActions.Name = "listActions"
         Me.listActions.Size = New System.Drawing.Size(606, 329)

@@ -886,7 +886,7 @@ Public Class Main
             wHandle.WriteLine("")
             wHandle.WriteLine("Error encountered at " & Format(Now, "d MMMM yyyy HH:mm"))
             wHandle.WriteLine("")
-            wHandle.WriteLine("Ten Foot Browser version: " & versionNumber & minorVersionNumber)
+            wHandle.WriteLine("Ten Foot Launcher version: " & versionNumber & minorVersionNumber)
             wHandle.WriteLine("")
             wHandle.WriteLine("Error was:")
             wHandle.WriteLine("  " & errorDetails)
