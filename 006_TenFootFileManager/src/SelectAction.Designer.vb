@@ -63,7 +63,6 @@ Partial Class SelectAction
         Me.listActions.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listActions.ForeColor = System.Drawing.Color.Black
         Me.listActions.FormattingEnabled = True
-        Me.listActions.ItemHeight = 25
         Me.listActions.Location = New System.Drawing.Point(7, 9)
         Me.listActions.Name = "listActions"
         Me.listActions.Size = New System.Drawing.Size(277, 354)
@@ -78,7 +77,7 @@ Partial Class SelectAction
         'SelectAction
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(310, 480)
         Me.Controls.Add(Me.listActions)
