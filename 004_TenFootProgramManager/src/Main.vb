@@ -367,7 +367,7 @@ Public Class Main
             ' Loops until a full pass makes no swap. With a single window the upper bound is 0 and
             ' the pass does nothing.
             For i As Integer = 0 To windows.GetUpperBound(0) - 1
-                If windows(i).WindowTitle.ToLower > windows(i + 1).WindowTitle.ToLower Then
+                If String.Compare(windows(i).WindowTitle, windows(i + 1).WindowTitle) > 0 Then
                     sorted = True
                     h = windows(i + 1)
                     windows(i + 1) = windows(i)
