@@ -1,8 +1,9 @@
-' Stand-in for the VB runtime's Shell, which under Mono runs a program only when given its full path.
-' Windows looks for a program named without a folder first in the folder of the program that asks,
-' and for any other relative path in the current folder; this does the same, then hands the full
-' path to the runtime's Shell. Being a module in the global namespace, it binds ahead of
-' Microsoft.VisualBasic.Interaction.Shell in the programs that reference this assembly.
+' Stand-in for the VB runtime's Shell, which under Mono runs a program given by a relative path only when
+' it is found on PATH. Windows looks for a program named without a folder first in the folder of the
+' program that asks, and takes any other relative path from the current folder; this does the same, then
+' hands the full path to the runtime's Shell (other names go to it as given). Being a module in the global
+' namespace, it binds ahead of Microsoft.VisualBasic.Interaction.Shell in the programs that reference this
+' assembly.
 Imports System.IO
 
 Public Module ShellStandIn
@@ -14,15 +15,15 @@ Public Module ShellStandIn
         If command.StartsWith("""") AndAlso command.IndexOf(""""c, 1) > 0 Then programEnd = command.IndexOf(""""c, 1) + 1
         If programEnd < 0 Then programEnd = command.Length
         Dim program As String = command.Substring(0, programEnd).Trim(""""c)
-        If program <> "" AndAlso Not Path.IsPathRooted(program) Then
-            Dim beside As String = Path.Combine(Application.StartupPath, program)
-            If Path.GetFileName(program) = program AndAlso File.Exists(beside) Then
-                program = beside
-            Else
-                program = Path.GetFullPath(program)
-            End If
-            command = """" & program & """" & command.Substring(programEnd)
+        Dim found As String = program
+        If Path.IsPathRooted(program) Then
+            ' Already a full path
+        ElseIf Path.GetFileName(program) <> program Then
+            found = Path.GetFullPath(program)
+        ElseIf File.Exists(Path.Combine(Application.StartupPath, program)) Then
+            found = Path.Combine(Application.StartupPath, program)
         End If
+        If found <> program Then command = """" & found & """" & command.Substring(programEnd)
         Return Interaction.Shell(command, Style, Wait, Timeout)
     End Function
 
