@@ -60,7 +60,7 @@ Public Class Help
 
         ' The base point size grows with the scaled form, so text keeps its proportion on larger
         ' screens.
-        newFont = New Font(oldFont.FontFamily, tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * myScale, oldFont.Style)
+        newFont = New Font(oldFont.FontFamily, CSng(tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * myScale), oldFont.Style)
 
         Me.txtHelp.Font = newFont
         Me.txtHelp.Text = mHelpText

@@ -149,6 +149,11 @@ Public Class RemoteMouse
         Me.Close()
     End Sub
 
+    ' Records where the form now is (its top-left corner), for the caller to move the mouse there
+    Private Sub UpdateMousePosition()
+        mNewMousePosition = New System.Drawing.Point(Me.Left, Me.Top)
+    End Sub
+
 #End Region
 
 End Class

@@ -249,6 +249,12 @@ Public Class TrimURLHistory
         ' DeleteHistory.
         Application.DoEvents()
     End Sub
+
+    Private Sub timerStatus_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerStatus.Tick
+        labStatus.Hide()
+        timerStatus.Enabled = False
+    End Sub
+
     Public Sub DeleteHistory(ByVal DeleteAll As Boolean)
         tfbSettings.Undefault("urlHistory")
         If DeleteAll Then

@@ -245,7 +245,7 @@ Public Class URLHistory
     End Sub
 
     Private Sub btnYellow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnYellow.Click
-        mReturnValue = "HistoryByTitle"
+        mReturnValue = "HistoryByURL"
         Me.Close()
     End Sub
 
