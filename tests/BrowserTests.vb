@@ -1,4 +1,6 @@
+Imports System.IO
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports System.Xml
 Imports Xunit
 Imports TenFootBrowser
@@ -13,7 +15,8 @@ Public Class BrowserTests
     Private Const PersonalFile As String = "Personal.TenFootBrowserSettings.xml"
     Private Const Settings As String = "<settings><keyCycleInterval>60000</keyCycleInterval><timeToShowStatus>100</timeToShowStatus>" & _
         "<keysAddress><registerCount>2</registerCount><key1Reg1>.</key1Reg1><key2Reg1>abc</key2Reg1><key3Reg1>def</key3Reg1>" & _
-        "<key1Reg2>/</key1Reg2><key2Reg2>ABC</key2Reg2></keysAddress><mainHelp>How the browser works</mainHelp></settings>"
+        "<key1Reg2>/</key1Reg2><key2Reg2>ABC</key2Reg2></keysAddress><keysDataEntry><registerCount>1</registerCount><key2Reg1>abc</key2Reg1>" & _
+        "</keysDataEntry><timesToFlashCursor>1</timesToFlashCursor><timeToFlashCursor>50</timeToFlashCursor><mainHelp>How the browser works</mainHelp></settings>"
 
     ' An exception thrown by a step taken on a dialog, thrown again once the dialog has closed
     Private stepError As Exception
@@ -86,6 +89,19 @@ Public Class BrowserTests
         Drive(Sub() Press(browser, "Main_KeyDown", Keys.Shift Or Keys.F6))
     End Sub
 
+    ' The browser reports that a page has loaded, as its engine would
+    Private Sub Load(ByVal browser As Main, ByVal address As String)
+        CallMember(browser, "browserMain_DocumentCompleted", browser.browserMain, New WebBrowserDocumentCompletedEventArgs(New Uri(address)))
+    End Sub
+
+    ' The addresses the page of links shown last leads to, in order
+    Private Function LinksShown() As String()
+        Dim page As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, "TenFootBrowserLinks.htm")
+        Dim links As String() = Regex.Matches(File.ReadAllText(page), "href=""([^""]*)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray
+        File.Delete(page)
+        Return links
+    End Function
+
     Private Function PersonalNodes(ByVal path As String) As String()
         Dim document As New XmlDocument
         document.Load(System.IO.Path.Combine(ProgramFolder, PersonalFile))
@@ -123,8 +139,9 @@ Public Class BrowserTests
                                   Press(menu, "Menu_KeyDown", Keys.Escape)
                               End Sub)
             Assert.Equal({"btnRed2", "btnGreen2", "btnYellow2", "btnBlue2", "btnBlue3", "btnGrey", "btnYellow4", "btnYellow3"}, focusedButtons)
+            ' Back in the browser, the page has the keys again
+            Assert.True(browser.browserMain.Focused)
             Assert.False(browser.labStatus.Visible)
-            Assert.True(browser.Visible)
         Finally
             browser.Close()
         End Try
@@ -214,7 +231,7 @@ Public Class BrowserTests
     Public Sub MakeThisPageYourHomeKeepsThePageShowingAsTheHomePage()
         Dim browser As Main = OpenBrowser()
         Try
-            CallMember(browser, "browserMain_DocumentCompleted", browser.browserMain, New WebBrowserDocumentCompletedEventArgs(New Uri("http://www.example.com/home")))
+            Load(browser, "http://www.example.com/home")
             FromMenu(browser, Sub(menu) menu.btnBlue3.PerformClick())
             Assert.Equal({"http://www.example.com/home"}, PersonalNodes("homePage/site/url"))
             Assert.True(browser.labStatus.Visible)
@@ -283,6 +300,182 @@ Public Class BrowserTests
                                   menu.btnRed3.PerformClick()
                               End Sub)
             Assert.Equal({True, True}, shownThenHidden)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryRecordsEachPageAndShowsItByDateTitleAndAddress()
+        WriteSettings(PersonalFile, "<TenFootBrowser><urlHistory>" & _
+                      "<site><url>http://b.example.com/</url><title>Alpha</title><lastVisited>2020-01-01T10:00:00</lastVisited></site>" & _
+                      "<site><url>http://a.example.com/</url><title>Beta</title><lastVisited>2020-01-02T10:00:00</lastVisited></site>" & _
+                      "</urlHistory></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Dim shown As New List(Of String())
+        Try
+            Load(browser, "http://c.example.com/")
+            Dim visited As Date = Date.Parse(PersonalNodes("urlHistory/site/lastVisited").Last)
+            Assert.InRange(Now.Subtract(visited).TotalSeconds, 0, 60)
+            For Each choice As String In {"btnRed", "btnGreen", "btnYellow"}
+                FromMenu(browser, Sub(menu)
+                                      OnOpen(Of URLHistory)(Sub(history) CType(GetMember(history, choice), Button).PerformClick())
+                                      menu.btnRed3.PerformClick()
+                                  End Sub)
+                shown.Add(LinksShown())
+            Next
+            ' By date the latest visit first; by title the untitled page (shown by its address) first
+            Assert.Equal({"http://c.example.com/", "http://a.example.com/", "http://b.example.com/"}, shown(0))
+            Assert.Equal({"http://c.example.com/", "http://b.example.com/", "http://a.example.com/"}, shown(1))
+            Assert.Equal({"http://a.example.com/", "http://b.example.com/", "http://c.example.com/"}, shown(2))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FavouritesAreShownByTitleAndAddressAndThePageIsAdded()
+        WriteSettings(PersonalFile, "<TenFootBrowser><favourites>" & _
+                      "<site><url>http://b.example.com/</url><title>Alpha</title></site>" & _
+                      "<site><url>http://a.example.com/</url><title>Beta</title></site>" & _
+                      "</favourites></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Dim shown As New List(Of String())
+        Try
+            For Each choice As String In {"btnRed", "btnGreen"}
+                FromMenu(browser, Sub(menu)
+                                      OnOpen(Of Favourites)(Sub(favourites) CType(GetMember(favourites, choice), Button).PerformClick())
+                                      menu.btnGreen3.PerformClick()
+                                  End Sub)
+                shown.Add(LinksShown())
+            Next
+            Assert.Equal({"http://b.example.com/", "http://a.example.com/"}, shown(0))
+            Assert.Equal({"http://a.example.com/", "http://b.example.com/"}, shown(1))
+
+            Load(browser, "http://c.example.com/")
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of Favourites)(Sub(favourites) favourites.btnYellow.PerformClick())
+                                  menu.btnGreen3.PerformClick()
+                              End Sub)
+            Assert.Equal("Page added to favourites", browser.labStatus.Text)
+            Assert.Equal({"http://b.example.com/", "http://a.example.com/", "http://c.example.com/"}, PersonalNodes("favourites/site/url"))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataEnteredIsKeptWithThePageAndOfferedAgainFromItsHistory()
+        Dim browser As Main = OpenBrowser()
+        Dim fromHistory As String = ""
+        Try
+            Load(browser, "http://c.example.com/form")
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of DataEntry)(Sub(entry)
+                                                           ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           CallMember(entry, "MceRemote_ButtonPressed", "YellowButton")
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           Press(entry, "DatEntry_KeyDown", Keys.Enter)
+                                                       End Sub)
+                                  menu.btnYellow1.PerformClick()
+                              End Sub)
+            Assert.Equal({"http://c.example.com/form"}, PersonalNodes("dataHistory/data/url"))
+            Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
+
+            ' Taken from the history it comes back with its line break; cancelling keeps nothing
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of DataEntry)(Sub(entry)
+                                                           OnOpen(Of UseDataHistory)(Sub(history) history.btnGreen.PerformClick())
+                                                           entry.btnBlue.PerformClick()
+                                                           fromHistory = entry.txtDataEntry.Text
+                                                           entry.btnRed.PerformClick()
+                                                       End Sub)
+                                  menu.btnYellow1.PerformClick()
+                              End Sub)
+            Assert.Equal("b" & vbCrLf & "a", fromHistory)
+            Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PopupsFollowTheDefaultUnlessTheSiteIsListedAndADeniedOneCanBeOpened()
+        Dim browser As Main = OpenBrowser()
+        Dim popup As New ComponentModel.CancelEventArgs
+        Try
+            Load(browser, "http://ads.example.com/page")
+            CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
+            Assert.True(popup.Cancel)
+            Assert.Equal("Popup denied", browser.labStatus.Text)
+
+            ' The engine would give the popup's address; Mono's null engine gives none
+            BrowserGlobals.lastDeniedPopup = "http://ads.example.com/popup"
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of ManagePopups)(Sub(popups)
+                                                              ' Following the default, then denied, then allowed
+                                                              popups.btnYellow.PerformClick()
+                                                              popups.btnYellow.PerformClick()
+                                                              popups.btnBlue.PerformClick()
+                                                          End Sub)
+                                  menu.btnYellow3.PerformClick()
+                              End Sub)
+            Assert.Equal("http://ads.example.com/popup", GetMember(browser, "lastAddress"))
+            Assert.Equal({"ads.example.com"}, PersonalNodes("allowPopupSites/item"))
+            popup = New ComponentModel.CancelEventArgs
+            CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
+            Assert.False(popup.Cancel)
+        Finally
+            BrowserGlobals.lastDeniedPopup = ""
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheRemoteMouseMovesThePointerAndClicksWhereItWasLeft()
+        Dim browser As Main = OpenBrowser()
+        Dim target As New Panel With {.Bounds = New Rectangle(200, 200, 300, 300)}
+        Dim clicks As New List(Of String)
+        AddHandler target.MouseDown, Sub(sender, e) clicks.Add(e.Button.ToString & " " & target.PointToScreen(e.Location).ToString)
+        browser.Controls.Add(target)
+        target.BringToFront()
+        Try
+            Cursor.Position = New Point(300, 300)
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of RemoteMouse)(Sub(mouse)
+                                                             For Each key As Keys In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
+                                                                 Press(mouse, "CursorArrows_KeyDown", key)
+                                                             Next
+                                                         End Sub)
+                                  menu.btnGreen1.PerformClick()
+                              End Sub)
+            Assert.True(PumpUntil(Function() clicks.Count = 1))
+            ' The remote's ZoomIn right-clicks
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of RemoteMouse)(Sub(mouse) CallMember(mouse, "MceRemote_ButtonPressed", "ZoomIn"))
+                                  menu.btnGreen1.PerformClick()
+                              End Sub)
+            Assert.True(PumpUntil(Function() clicks.Count = 2))
+            Assert.Equal({"Left {X=310,Y=305}", "Right {X=310,Y=305}"}, clicks)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HighlightCursorFlashesTheArrowsAroundThePointerAndGoes()
+        Dim browser As Main = OpenBrowser()
+        Dim centre As Point
+        Try
+            Cursor.Position = New Point(400, 300)
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of CursorArrows)(Sub(arrows) centre = New Point(arrows.Left + arrows.Width \ 2, arrows.Top + arrows.Height \ 2))
+                                  menu.btnGreen4.PerformClick()
+                              End Sub)
+            Assert.Equal(New Point(400, 300), centre)
+            Assert.Empty(Application.OpenForms.OfType(Of CursorArrows))
         Finally
             browser.Close()
         End Try
