@@ -1,0 +1,484 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Xml
+Imports Xunit
+Imports TenFootBrowser
+
+' The browser (008), through its own Main window: its keys pressed, the Menu's buttons clicked and
+' each dialog the Menu opens driven while it is showing. Mono's browser control has no engine here,
+' so a page "loading" is the browser's DocumentCompleted event handed to Main's handler.
+Public Class BrowserTests
+    Implements IDisposable
+
+    Private Const SettingsFile As String = "TenFootBrowserSettings.xml"
+    Private Const PersonalFile As String = "Personal.TenFootBrowserSettings.xml"
+    Private Const Settings As String = "<settings><keyCycleInterval>60000</keyCycleInterval><timeToShowStatus>100</timeToShowStatus>" & _
+        "<keysAddress><registerCount>2</registerCount><key1Reg1>.</key1Reg1><key2Reg1>abc</key2Reg1><key3Reg1>def</key3Reg1>" & _
+        "<key1Reg2>/</key1Reg2><key2Reg2>ABC</key2Reg2></keysAddress><keysDataEntry><registerCount>1</registerCount><key2Reg1>abc</key2Reg1>" & _
+        "</keysDataEntry><timesToFlashCursor>1</timesToFlashCursor><timeToFlashCursor>50</timeToFlashCursor><mainHelp>How the browser works</mainHelp></settings>"
+
+    ' An exception thrown by a step taken on a dialog, thrown again once the dialog has closed
+    Private stepError As Exception
+
+    Public Sub New()
+        WriteSettings(SettingsFile, Settings)
+        DeleteSettings(PersonalFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DeleteSettings(SettingsFile, PersonalFile)
+    End Sub
+
+    Private Function OpenBrowser() As Main
+        Dim browser As New Main
+        browser.Show()
+        Application.DoEvents()
+        Return browser
+    End Function
+
+    Private Sub Press(ByVal form As Form, ByVal handler As String, ByVal keyData As Keys)
+        CallMember(form, handler, form, New KeyEventArgs(keyData))
+    End Sub
+
+    ' When the next form of that type shows, takes the step on it from a timer (the modal loop
+    ' showing it is then running). A failing step closes the form and its error is kept.
+    Private Sub OnOpen(Of T As Form)(ByVal stepToTake As Action(Of T))
+        Dim known As New List(Of T)(Application.OpenForms.OfType(Of T))
+        Dim giveUp As Date = Now.AddSeconds(10)
+        Dim watcher As New Timer With {.Interval = 50}
+        AddHandler watcher.Tick, Sub()
+                                     Dim opened As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso Not known.Contains(f))
+                                     If opened Is Nothing AndAlso Now < giveUp Then Exit Sub
+                                     watcher.Dispose()
+                                     If opened Is Nothing Then Exit Sub
+                                     Try
+                                         stepToTake(opened)
+                                     Catch ex As Exception
+                                         If stepError Is Nothing Then stepError = ex
+                                         opened.Close()
+                                     End Try
+                                 End Sub
+        watcher.Start()
+    End Sub
+
+    ' Runs the action, which opens dialogs; any left open after 20 seconds are closed. Fails with
+    ' any step's error.
+    Private Sub Drive(ByVal action As Action)
+        Dim giveUp As Date = Now.AddSeconds(20)
+        Dim watchdog As New Timer With {.Interval = 500}
+        AddHandler watchdog.Tick, Sub()
+                                      If Now < giveUp Then Exit Sub
+                                      If stepError Is Nothing Then stepError = New TimeoutException("A dialog was left open")
+                                      For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).Reverse.ToList
+                                          f.Close()
+                                      Next
+                                  End Sub
+        watchdog.Start()
+        Try
+            action()
+        Finally
+            watchdog.Dispose()
+        End Try
+        If stepError IsNot Nothing Then Throw New Exception("A dialog step failed", stepError)
+    End Sub
+
+    ' Opens the Menu with the Menu key and takes the step on it
+    Private Sub FromMenu(ByVal browser As Main, ByVal stepToTake As Action(Of TenFootBrowser.Menu))
+        OnOpen(stepToTake)
+        Drive(Sub() Press(browser, "Main_KeyDown", Keys.Shift Or Keys.F6))
+    End Sub
+
+    ' The browser reports that a page has loaded, as its engine would
+    Private Sub Load(ByVal browser As Main, ByVal address As String)
+        CallMember(browser, "browserMain_DocumentCompleted", browser.browserMain, New WebBrowserDocumentCompletedEventArgs(New Uri(address)))
+    End Sub
+
+    ' The addresses the page of links shown last leads to, in order
+    Private Function LinksShown() As String()
+        Dim page As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, "TenFootBrowserLinks.htm")
+        Dim links As String() = Regex.Matches(File.ReadAllText(page), "href=""([^""]*)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray
+        File.Delete(page)
+        Return links
+    End Function
+
+    Private Function PersonalNodes(ByVal path As String) As String()
+        Dim document As New XmlDocument
+        document.Load(System.IO.Path.Combine(ProgramFolder, PersonalFile))
+        Return document.DocumentElement.SelectNodes(path).Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray
+    End Function
+
+    <Fact>
+    Public Sub TheBrowserOpensOverTheWorkingAreaWithTheUsersPopupRules()
+        WriteSettings(PersonalFile, "<TenFootBrowser><defaultNewWindowAction>allow</defaultNewWindowAction>" & _
+                      "<allowPopupSites><item>a.example.com</item></allowPopupSites></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Try
+            Assert.Equal(Screen.GetWorkingArea(browser), browser.Bounds)
+            Assert.False(BrowserGlobals.defaultNewWindowDenyAction)
+            Assert.Equal({"a.example.com"}, BrowserGlobals.allowPopupSites)
+            Assert.Null(BrowserGlobals.denyPopupSites)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheMenuKeyOpensTheMenuWhoseArrowsMoveByRowsAndColumns()
+        Dim browser As Main = OpenBrowser()
+        Dim focusedButtons As New List(Of String)
+        Try
+            FromMenu(browser, Sub(menu)
+                                  For Each arrow As Keys In {Keys.Down, Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down, Keys.Left, Keys.Up}
+                                      Press(menu, "Menu_KeyDown", arrow)
+                                      focusedButtons.Add(menu.ActiveControl.Name)
+                                  Next
+                                  ' Only the row with the focus keeps its colours
+                                  Assert.Equal(Color.Red, menu.btnRed3.BackColor)
+                                  Assert.Equal(Color.LightGray, menu.btnRed1.BackColor)
+                                  Press(menu, "Menu_KeyDown", Keys.Escape)
+                              End Sub)
+            Assert.Equal({"btnRed2", "btnGreen2", "btnYellow2", "btnBlue2", "btnBlue3", "btnGrey", "btnYellow4", "btnYellow3"}, focusedButtons)
+            ' Back in the browser, the page has the keys again
+            Assert.True(browser.browserMain.Focused)
+            Assert.False(browser.labStatus.Visible)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GoToAddressTakesAnAddressTypedOnTheNumberKeysAndOffersItAgain()
+        Dim browser As Main = OpenBrowser()
+        Dim typed As String = ""
+        Try
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of NewAddress)(Sub(entry)
+                                                            ' 2 twice gives b, 1 a dot, then the second register's capitals: 2 three times gives C
+                                                            For Each key As Keys In {Keys.D2, Keys.D2, Keys.D1, Keys.PageDown, Keys.D2, Keys.D2, Keys.D2}
+                                                                Press(entry, "NewAddress_KeyDown", key)
+                                                            Next
+                                                            typed = entry.txtDataEntry.Text
+                                                            Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                        End Sub)
+                                  menu.btnBlue1.PerformClick()
+                              End Sub)
+            Assert.Equal("b.C", typed)
+            Assert.Equal("b.C", GetMember(browser, "lastAddress"))
+
+            ' The remote's Menu button opens the menu too; with an empty box green first fills in the previous address
+            OnOpen(Of TenFootBrowser.Menu)(Sub(menu)
+                                               OnOpen(Of NewAddress)(Sub(entry)
+                                                                         Assert.Equal("Get previous address", entry.btnGreen.Text)
+                                                                         Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                                         typed = entry.txtDataEntry.Text
+                                                                         entry.btnRed.PerformClick()
+                                                                     End Sub)
+                                               menu.btnBlue1.PerformClick()
+                                           End Sub)
+            Drive(Sub() CallMember(browser, "MceRemote_ButtonPressed", "Menu"))
+            Assert.Equal("b.C", typed)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AFragmentIsAddedUsedAndDeletedWithoutGoingAnywhere()
+        Dim browser As Main = OpenBrowser()
+        Dim typed As String = ""
+        Dim listed As New List(Of String)
+        Try
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of NewAddress)(Sub(entry)
+                                                            Press(entry, "NewAddress_KeyDown", Keys.D2)
+                                                            Press(entry, "NewAddress_KeyDown", Keys.D2)
+                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F4)
+                                                        End Sub)
+                                  menu.btnBlue1.PerformClick()
+                              End Sub)
+            Assert.Equal({"b"}, PersonalNodes("fragments/item"))
+            Assert.Equal("", GetMember(browser, "lastAddress"))
+
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of NewAddress)(Sub(entry)
+                                                            Press(entry, "NewAddress_KeyDown", Keys.D3)
+                                                            OnOpen(Of UseFragment)(Sub(fragments) fragments.btnGreen.PerformClick())
+                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5)
+                                                            typed = entry.txtDataEntry.Text
+                                                            ' Yellow asks, and a second press deletes
+                                                            OnOpen(Of UseFragment)(Sub(fragments)
+                                                                                       fragments.btnYellow.PerformClick()
+                                                                                       fragments.btnYellow.PerformClick()
+                                                                                       listed.AddRange(fragments.listFragments.Items.Cast(Of String))
+                                                                                       fragments.btnRed.PerformClick()
+                                                                                   End Sub)
+                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5)
+                                                            entry.btnRed.PerformClick()
+                                                        End Sub)
+                                  menu.btnBlue1.PerformClick()
+                              End Sub)
+            Assert.Equal("db", typed)
+            Assert.Equal({"No fragments available"}, listed)
+            Assert.Empty(PersonalNodes("fragments/item"))
+            Assert.Equal("", GetMember(browser, "lastAddress"))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MakeThisPageYourHomeKeepsThePageShowingAsTheHomePage()
+        Dim browser As Main = OpenBrowser()
+        Try
+            Load(browser, "http://www.example.com/home")
+            FromMenu(browser, Sub(menu) menu.btnBlue3.PerformClick())
+            Assert.Equal({"http://www.example.com/home"}, PersonalNodes("homePage/site/url"))
+            Assert.True(browser.labStatus.Visible)
+            Assert.Equal("Home page updated", browser.labStatus.Text)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MinimiseBrowserMinimisesTheWindow()
+        Dim browser As Main = OpenBrowser()
+        Try
+            FromMenu(browser, Sub(menu) menu.btnYellow4.PerformClick())
+            ' With no window manager under Xvfb nothing minimises the window: Mono keeps the state asked for
+            Assert.Equal(FormWindowState.Minimized, GetType(Form).GetField("window_state", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(browser))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExitTheBrowserClosesIt()
+        Dim browser As Main = OpenBrowser()
+        Try
+            FromMenu(browser, Sub(menu) menu.btnRed1.PerformClick())
+            Assert.True(browser.IsDisposed)
+        Finally
+            If Not browser.IsDisposed Then browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub F1ShowsTheBrowsersHelp()
+        Dim browser As Main = OpenBrowser()
+        Dim shown As String = ""
+        Try
+            OnOpen(Of TenFootBrowser.Help)(Sub(help)
+                                shown = help.txtHelp.Text
+                                help.Close()
+                            End Sub)
+            Drive(Sub() Press(browser, "Main_KeyDown", Keys.F1))
+            Assert.Equal("How the browser works", shown)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrimmingHistoryShowsItsMessageOnlyForAWhile()
+        Dim browser As Main = OpenBrowser()
+        Dim shownThenHidden As New List(Of Boolean)
+        Try
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of URLHistory)(Sub(history)
+                                                            OnOpen(Of TrimURLHistory)(Sub(trim)
+                                                                                          trim.btnYellow.PerformClick()
+                                                                                          trim.btnYellow.PerformClick()
+                                                                                          shownThenHidden.Add(trim.labStatus.Visible)
+                                                                                          shownThenHidden.Add(PumpUntil(Function() Not trim.labStatus.Visible, 3000))
+                                                                                          trim.btnRed.PerformClick()
+                                                                                      End Sub)
+                                                            history.btnBlue.PerformClick()
+                                                            history.Close()
+                                                        End Sub)
+                                  menu.btnRed3.PerformClick()
+                              End Sub)
+            Assert.Equal({True, True}, shownThenHidden)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryRecordsEachPageAndShowsItByDateTitleAndAddress()
+        WriteSettings(PersonalFile, "<TenFootBrowser><urlHistory>" & _
+                      "<site><url>http://b.example.com/</url><title>Alpha</title><lastVisited>2020-01-01T10:00:00</lastVisited></site>" & _
+                      "<site><url>http://a.example.com/</url><title>Beta</title><lastVisited>2020-01-02T10:00:00</lastVisited></site>" & _
+                      "</urlHistory></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Dim shown As New List(Of String())
+        Try
+            Load(browser, "http://c.example.com/")
+            Dim visited As Date = Date.Parse(PersonalNodes("urlHistory/site/lastVisited").Last)
+            Assert.InRange(Now.Subtract(visited).TotalSeconds, 0, 60)
+            For Each choice As String In {"btnRed", "btnGreen", "btnYellow"}
+                FromMenu(browser, Sub(menu)
+                                      OnOpen(Of URLHistory)(Sub(history) CType(GetMember(history, choice), Button).PerformClick())
+                                      menu.btnRed3.PerformClick()
+                                  End Sub)
+                shown.Add(LinksShown())
+            Next
+            ' By date the latest visit first; by title the untitled page (shown by its address) first
+            Assert.Equal({"http://c.example.com/", "http://a.example.com/", "http://b.example.com/"}, shown(0))
+            Assert.Equal({"http://c.example.com/", "http://b.example.com/", "http://a.example.com/"}, shown(1))
+            Assert.Equal({"http://a.example.com/", "http://b.example.com/", "http://c.example.com/"}, shown(2))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FavouritesAreShownByTitleAndAddressAndThePageIsAdded()
+        WriteSettings(PersonalFile, "<TenFootBrowser><favourites>" & _
+                      "<site><url>http://b.example.com/</url><title>Alpha</title></site>" & _
+                      "<site><url>http://a.example.com/</url><title>Beta</title></site>" & _
+                      "</favourites></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Dim shown As New List(Of String())
+        Try
+            For Each choice As String In {"btnRed", "btnGreen"}
+                FromMenu(browser, Sub(menu)
+                                      OnOpen(Of Favourites)(Sub(favourites) CType(GetMember(favourites, choice), Button).PerformClick())
+                                      menu.btnGreen3.PerformClick()
+                                  End Sub)
+                shown.Add(LinksShown())
+            Next
+            Assert.Equal({"http://b.example.com/", "http://a.example.com/"}, shown(0))
+            Assert.Equal({"http://a.example.com/", "http://b.example.com/"}, shown(1))
+
+            Load(browser, "http://c.example.com/")
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of Favourites)(Sub(favourites) favourites.btnYellow.PerformClick())
+                                  menu.btnGreen3.PerformClick()
+                              End Sub)
+            Assert.Equal("Page added to favourites", browser.labStatus.Text)
+            Assert.Equal({"http://b.example.com/", "http://a.example.com/", "http://c.example.com/"}, PersonalNodes("favourites/site/url"))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataEnteredIsKeptWithThePageAndOfferedAgainFromItsHistory()
+        Dim browser As Main = OpenBrowser()
+        Dim fromHistory As String = ""
+        Try
+            Load(browser, "http://c.example.com/form")
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of DataEntry)(Sub(entry)
+                                                           ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           CallMember(entry, "MceRemote_ButtonPressed", "YellowButton")
+                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                           Press(entry, "DatEntry_KeyDown", Keys.Enter)
+                                                       End Sub)
+                                  menu.btnYellow1.PerformClick()
+                              End Sub)
+            Assert.Equal({"http://c.example.com/form"}, PersonalNodes("dataHistory/data/url"))
+            Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
+
+            ' Taken from the history it comes back with its line break; cancelling keeps nothing
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of DataEntry)(Sub(entry)
+                                                           OnOpen(Of UseDataHistory)(Sub(history) history.btnGreen.PerformClick())
+                                                           entry.btnBlue.PerformClick()
+                                                           fromHistory = entry.txtDataEntry.Text
+                                                           entry.btnRed.PerformClick()
+                                                       End Sub)
+                                  menu.btnYellow1.PerformClick()
+                              End Sub)
+            Assert.Equal("b" & vbCrLf & "a", fromHistory)
+            Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PopupsFollowTheDefaultUnlessTheSiteIsListedAndADeniedOneCanBeOpened()
+        Dim browser As Main = OpenBrowser()
+        Dim popup As New ComponentModel.CancelEventArgs
+        Try
+            Load(browser, "http://ads.example.com/page")
+            CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
+            Assert.True(popup.Cancel)
+            Assert.Equal("Popup denied", browser.labStatus.Text)
+
+            ' The engine would give the popup's address; Mono's null engine gives none
+            BrowserGlobals.lastDeniedPopup = "http://ads.example.com/popup"
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of ManagePopups)(Sub(popups)
+                                                              ' Following the default, then denied, then allowed
+                                                              popups.btnYellow.PerformClick()
+                                                              popups.btnYellow.PerformClick()
+                                                              popups.btnBlue.PerformClick()
+                                                          End Sub)
+                                  menu.btnYellow3.PerformClick()
+                              End Sub)
+            Assert.Equal("http://ads.example.com/popup", GetMember(browser, "lastAddress"))
+            Assert.Equal({"ads.example.com"}, PersonalNodes("allowPopupSites/item"))
+            popup = New ComponentModel.CancelEventArgs
+            CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
+            Assert.False(popup.Cancel)
+        Finally
+            BrowserGlobals.lastDeniedPopup = ""
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheRemoteMouseMovesThePointerAndClicksWhereItWasLeft()
+        Dim browser As Main = OpenBrowser()
+        Dim target As New Panel With {.Bounds = New Rectangle(200, 200, 300, 300)}
+        Dim clicks As New List(Of String)
+        AddHandler target.MouseDown, Sub(sender, e) clicks.Add(e.Button.ToString & " " & target.PointToScreen(e.Location).ToString)
+        browser.Controls.Add(target)
+        target.BringToFront()
+        Try
+            Cursor.Position = New Point(300, 300)
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of RemoteMouse)(Sub(mouse)
+                                                             For Each key As Keys In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
+                                                                 Press(mouse, "CursorArrows_KeyDown", key)
+                                                             Next
+                                                         End Sub)
+                                  menu.btnGreen1.PerformClick()
+                              End Sub)
+            Assert.True(PumpUntil(Function() clicks.Count = 1))
+            ' The remote's ZoomIn right-clicks
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of RemoteMouse)(Sub(mouse) CallMember(mouse, "MceRemote_ButtonPressed", "ZoomIn"))
+                                  menu.btnGreen1.PerformClick()
+                              End Sub)
+            Assert.True(PumpUntil(Function() clicks.Count = 2))
+            Assert.Equal({"Left {X=310,Y=305}", "Right {X=310,Y=305}"}, clicks)
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HighlightCursorFlashesTheArrowsAroundThePointerAndGoes()
+        Dim browser As Main = OpenBrowser()
+        Dim centre As Point
+        Try
+            Cursor.Position = New Point(400, 300)
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of CursorArrows)(Sub(arrows) centre = New Point(arrows.Left + arrows.Width \ 2, arrows.Top + arrows.Height \ 2))
+                                  menu.btnGreen4.PerformClick()
+                              End Sub)
+            Assert.Equal(New Point(400, 300), centre)
+            Assert.Empty(Application.OpenForms.OfType(Of CursorArrows))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+End Class
