@@ -592,7 +592,7 @@ Public Class FormEntry
         ' Scales from the designer font each time. A 1440-pixel-wide form gives 2.25, so a 15.75pt
         ' font becomes about 35.4pt.
         Dim sizeFactor As Double = Me.Width / 640
-        Dim newLabelFont As New Font(initialStatusLabelFont.FontFamily, initialStatusLabelFont.Size * sizeFactor, initialStatusLabelFont.Style)
+        Dim newLabelFont As New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * sizeFactor), initialStatusLabelFont.Style)
         labStatus.Font = newLabelFont
 
         ' When the label would not fit inside the margins, it takes the full width between them at

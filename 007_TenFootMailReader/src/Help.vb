@@ -54,7 +54,7 @@ Public Class Help
         txtHelp.BackColor = System.Drawing.Color.FromArgb(Convert.ToInt32(tfbSettings.GetStringSetting("helpPageColour", "0"), 16) - 16777216)
         txtHelp.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(tfbSettings.GetStringSetting("helpColour", "FFFF00"), 16) - 16777216)
         ' Scale does not resize the font, so it is scaled here; e.g. 24 * 2.25 = 54 pt.
-        textBoxFont = New Font(textBoxFontOriginal.FontFamily, tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * widthScale, textBoxFontOriginal.Style)
+        textBoxFont = New Font(textBoxFontOriginal.FontFamily, CSng(tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * widthScale), textBoxFontOriginal.Style)
         txtHelp.Font = textBoxFont
         txtHelp.Text = mHelpText
         txtHelp.SelectionStart = 0

@@ -66,7 +66,6 @@ Partial Class Main
         Me.listEmailAccounts.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listEmailAccounts.ForeColor = System.Drawing.Color.Black
         Me.listEmailAccounts.FormattingEnabled = True
-        Me.listEmailAccounts.ItemHeight = 25
         Me.listEmailAccounts.Location = New System.Drawing.Point(7, 9)
         Me.listEmailAccounts.Name = "listEmailAccounts"
         Me.listEmailAccounts.Size = New System.Drawing.Size(606, 329)

@@ -65,7 +65,6 @@ Partial Class ShowTitles
         Me.listEmailTitles.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listEmailTitles.ForeColor = System.Drawing.Color.Black
         Me.listEmailTitles.FormattingEnabled = True
-        Me.listEmailTitles.ItemHeight = 25
         Me.listEmailTitles.Location = New System.Drawing.Point(7, 9)
         Me.listEmailTitles.Name = "listEmailTitles"
         Me.listEmailTitles.Size = New System.Drawing.Size(606, 354)
