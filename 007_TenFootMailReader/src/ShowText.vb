@@ -619,12 +619,12 @@ Public Class ShowText
                 .ScrollBars = ScrollBars.Both
                 .WordWrap = False
                 ShowCaret(.Handle)
-                btnGreen.Text = RegionaliseText("showText2", "Do not wrap text")
+                btnGreen.Text = RegionaliseText("showText3", "Wrap text")
             Else
                 .ScrollBars = ScrollBars.Vertical
                 .WordWrap = True
                 HideCaret(.Handle)
-                btnGreen.Text = RegionaliseText("showText3", "Wrap text")
+                btnGreen.Text = RegionaliseText("showText2", "Do not wrap text")
             End If
 
             .SelectionLength = 0

@@ -91,7 +91,7 @@ Public Class ShowTitles
                 btnGreen.PerformClick()
                 e.SuppressKeyPress = True
             ElseIf e.KeyCode = Keys.Escape Then
-                Me.Close()
+                btnRed.PerformClick()
             ElseIf e.KeyCode = Keys.F1 Then
                 ' Remove the MceRemote Handler, so that help can be initiated
                 ShowHelp("showTitlesHelp")
