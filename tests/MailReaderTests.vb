@@ -4,7 +4,7 @@ Imports TenFootMailReader
 Imports Xunit
 
 ' The mail reader (007), through its own forms as the program joins them, against the POP3 server that
-' tests/pop3server.sh runs on 127.0.0.1:11110 (user tester, three test mails). The modal forms the program
+' tests/pop3server.sh starts on 127.0.0.1:11110 (user tester, three test mails; .ci/run starts it). The modal forms the program
 ' opens one inside another are worked by Drive: each step waits for its form to be the newest and ready,
 ' then acts on it. A window manager would activate each new form; there is none under Xvfb, so Drive
 ' raises Activated itself, once a form.
@@ -22,9 +22,9 @@ Public Class MailReaderTests
         DeleteSettings(PersonalFile)
     End Sub
 
-    ' Starts the server if needed and puts its mailbox back to the three test mails
+    ' Puts the server's mailbox back to the three test mails (the server itself is started before the tests)
     Private Sub ResetServer()
-        Dim script As Process = Process.Start("bash", Path.Combine(ProgramFolder, "..", "pop3server.sh"))
+        Dim script As Process = Process.Start("bash", Path.Combine(ProgramFolder, "..", "pop3server.sh") & " fill")
         Assert.True(script.WaitForExit(30000))
         Assert.Equal(0, script.ExitCode)
     End Sub

@@ -3,7 +3,8 @@
 # 127.0.0.1 port 11110, one account (user "tester", password "tenfoot") whose mailbox holds the three test
 # mails below. Each run writes the configuration, puts the mailbox back to those three mails and starts the
 # server, or leaves it running (reloaded if its configuration changed). Run as root: dovecot drops to its
-# own users and reads the mail as "nobody". The tests run it before each test that reads or deletes mail.
+# own users and reads the mail as "nobody". "pop3server.sh fill" only puts the mailbox back and checks that
+# the server answers: the tests run that before each test that reads or deletes mail.
 set -euo pipefail
 dir=/tmp/tenfoot-pop3
 port=11110
@@ -88,7 +89,9 @@ EOF
 chown -R nobody:"$(id -gn nobody)" "$dir/home"
 
 # Start the server, or reload it when it runs with another configuration
-if [ -f "$dir/run/master.pid" ] && kill -0 "$(cat "$dir/run/master.pid")" 2>/dev/null; then
+if [ "${1:-}" = fill ]; then
+    :
+elif [ -f "$dir/run/master.pid" ] && kill -0 "$(cat "$dir/run/master.pid")" 2>/dev/null; then
     if ! cmp -s "$dir/dovecot.conf.new" "$dir/dovecot.conf"; then
         mv "$dir/dovecot.conf.new" "$dir/dovecot.conf"
         kill -HUP "$(cat "$dir/run/master.pid")"
@@ -101,5 +104,5 @@ for _ in $(seq 50); do
     (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && exit 0
     sleep 0.1
 done
-echo "The POP3 server did not start: see $dir/dovecot.log" >&2
+echo "The POP3 server does not answer on 127.0.0.1:$port: start it with tests/pop3server.sh (see $dir/dovecot.log)" >&2
 exit 1
