@@ -193,9 +193,8 @@ Module Module1
             End Try
 
 
-            ' Keeps only the text after the last backslash, e.g. C:\Downloads\show.torrent gives
-            ' show.torrent.
-            Dim torrentFileName As String = f.FullName
+            ' Keeps only the file's own name, e.g. C:\Downloads\show.torrent gives show.torrent.
+            Dim torrentFileName As String = f.Name
             While torrentFileName.Contains("\")
                 torrentFileName = torrentFileName.Substring(torrentFileName.IndexOf("\") + 1)
             End While
