@@ -4,9 +4,10 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ' TFBT (005), through its own Sub Main run with the command line it is given: with no argument it
-' writes the .torrent association, with a path it submits that torrent to the BitTorrent client.
+' writes the .torrent association, with a path it submits that torrent to the BitTorrent client. A window
+' manager runs meanwhile (as for the client itself), through which the client's window is brought forward.
 Public Class TFBTTests
-    Implements IDisposable
+    Implements IDisposable, IClassFixture(Of WindowManager)
 
     ' Mono keeps HKEY_CLASSES_ROOT in its machine registry (/etc/mono/registry); the tests keep a
     ' fresh one beside them
@@ -26,11 +27,12 @@ Public Class TFBTTests
     Private ReadOnly torrent As String = Path.Combine(folder, "show.torrent")
     Private ReadOnly submitted As String = Path.Combine(folder, "BitTorrents", "Torrents", "show.torrent")
     Private ReadOnly started As String = Path.Combine(folder, "started")
+    Private ReadOnly clientTitle As String = "BitTorrent Client " & Guid.NewGuid.ToString("N")
 
     Public Sub New()
         Directory.CreateDirectory(folder)
         File.WriteAllText(torrent, "d8:announce16:http://127.0.0.1e")
-        ' the client stand-in: a command that leaves a file when it runs
+        ' the client stand-in: a command that leaves a file when it runs, and a title no other window has
         WriteClientSettings("touch " & started)
     End Sub
 
@@ -41,7 +43,8 @@ Public Class TFBTTests
 
     Private Sub WriteClientSettings(ByVal client As String)
         WriteSettings("Personal.TenFootBTClientSettings.xml", "<TenFootBTClient><torrentFolder>" & Path.Combine(folder, "BitTorrents") &
-                      "</torrentFolder><TFBTClientFullPath>" & client & "</TFBTClientFullPath><SecondsToShowSuccessMessage>2</SecondsToShowSuccessMessage></TenFootBTClient>")
+                      "</torrentFolder><TFBTClientWindowName>" & clientTitle & "</TFBTClientWindowName><TFBTClientFullPath>" & client &
+                      "</TFBTClientFullPath><SecondsToShowSuccessMessage>2</SecondsToShowSuccessMessage></TenFootBTClient>")
     End Sub
 
     ' Runs TFBT's Sub Main as "TFBT.exe <arguments>" would, then takes away what it leaves in this process
@@ -115,6 +118,21 @@ Public Class TFBTTests
         Assert.InRange(watch.ElapsedMilliseconds, 1500, 6000)
         Assert.Equal(File.ReadAllText(torrent), File.ReadAllText(submitted))
         Assert.True(PumpUntil(Function() File.Exists(started)))
+    End Sub
+
+    <Fact>
+    Public Sub ARunningClientIsBroughtForwardNotStartedAgain()
+        Dim client As New Form With {.Text = clientTitle}
+        client.Show()
+        Pump(300)
+        Try
+            Assert.StartsWith("This torrent has been submitted for processing:", Submit(torrent)(0))
+            Assert.True(File.Exists(submitted))
+            Pump(300)
+            Assert.False(File.Exists(started))
+        Finally
+            client.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -268,9 +268,9 @@ Module Module1
             If Not clientIsRunning Then
                 Try
                     ' Wait is False, so Shell returns without waiting for the client to exit.
-                    Shell(tfbSettings.GetStringSetting("TFBTClientFullPath", Application.StartupPath & "\TenFootBTClient.exe"), AppWinStyle.NormalFocus, False)
+                    Shell(tfbSettings.GetStringSetting("TFBTClientFullPath", IO.Path.Combine(Application.StartupPath, "TenFootBTClient.exe")), AppWinStyle.NormalFocus, False)
                 Catch ex As System.Exception
-                    actionTaken = RegionaliseText("TFBT15", "Problem encountered when running program") & ": " & vbCrLf & tfbSettings.GetStringSetting("TFBTClientFullPath", Application.StartupPath & "\TenFootBTClient.exe") & vbCrLf & RegionaliseText("TFBT6", "Problem is") & ": " & ex.Message
+                    actionTaken = RegionaliseText("TFBT15", "Problem encountered when running program") & ": " & vbCrLf & tfbSettings.GetStringSetting("TFBTClientFullPath", IO.Path.Combine(Application.StartupPath, "TenFootBTClient.exe")) & vbCrLf & RegionaliseText("TFBT6", "Problem is") & ": " & ex.Message
                     Dim errorDialog As Main = New Main
                     errorDialog.ShowDialog()
                     errorDialog.Dispose()
