@@ -107,10 +107,17 @@ static long WmState(Window w)
 
 static int WindowManagerRunning(void)
 {
-    unsigned long n; int running;
+    unsigned long n, m; int running = 0, previousError = xError;
     Window *check = (Window *)Property(DefaultRootWindow(dpy), "_NET_SUPPORTING_WM_CHECK", XA_WINDOW, &n);
-    running = check && n > 0;
+    /* The check window names itself while its window manager runs; the root's property outlives a
+       window manager that was killed, naming a window that is gone */
+    if (check && n > 0) {
+        Window *self = (Window *)Property(check[0], "_NET_SUPPORTING_WM_CHECK", XA_WINDOW, &m);
+        running = self && m > 0 && self[0] == check[0];
+        if (self) XFree(self);
+    }
     if (check) XFree(check);
+    xError = previousError;
     return running;
 }
 
