@@ -69,7 +69,6 @@ Partial Class Main
         Me.listCommands.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listCommands.ForeColor = System.Drawing.Color.Black
         Me.listCommands.FormattingEnabled = True
-        Me.listCommands.ItemHeight = 25
         Me.listCommands.Location = New System.Drawing.Point(0, 0)
         Me.listCommands.Name = "listCommands"
         Me.listCommands.Size = New System.Drawing.Size(145, 404)
@@ -82,7 +81,6 @@ Partial Class Main
         Me.listWindows.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listWindows.ForeColor = System.Drawing.Color.Yellow
         Me.listWindows.FormattingEnabled = True
-        Me.listWindows.ItemHeight = 25
         Me.listWindows.Location = New System.Drawing.Point(146, 0)
         Me.listWindows.Name = "listWindows"
         Me.listWindows.Size = New System.Drawing.Size(468, 404)
@@ -98,7 +96,7 @@ Partial Class Main
         'Main
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(614, 454)
         Me.Controls.Add(Me.labStatus)

@@ -136,7 +136,6 @@ Partial Class Main
         Me.labStatus.Size = New System.Drawing.Size(28, 27)
         Me.labStatus.TabIndex = 7
         Me.labStatus.Text = "X"
-        Me.labStatus.UseCompatibleTextRendering = True
         Me.labStatus.Visible = False
         '
         'timerStatus

@@ -262,7 +262,7 @@ Partial Class Menu
         'Menu
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.CancelButton = Me.btnGrey
         Me.ClientSize = New System.Drawing.Size(620, 460)

@@ -65,7 +65,6 @@ Partial Class TrimFavourites
         Me.listFavourites.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listFavourites.ForeColor = System.Drawing.Color.Black
         Me.listFavourites.FormattingEnabled = True
-        Me.listFavourites.ItemHeight = 25
         Me.listFavourites.Location = New System.Drawing.Point(7, 9)
         Me.listFavourites.Name = "listFavourites"
         Me.listFavourites.Size = New System.Drawing.Size(606, 329)
@@ -100,7 +99,7 @@ Partial Class TrimFavourites
         'TrimFavourites
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(620, 460)
         Me.Controls.Add(Me.labStatus)

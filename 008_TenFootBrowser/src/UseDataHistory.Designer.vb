@@ -67,7 +67,6 @@ Partial Class UseDataHistory
         Me.listDataHistory.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listDataHistory.ForeColor = System.Drawing.Color.Black
         Me.listDataHistory.FormattingEnabled = True
-        Me.listDataHistory.ItemHeight = 25
         Me.listDataHistory.Location = New System.Drawing.Point(7, 9)
         Me.listDataHistory.Name = "listDataHistory"
         Me.listDataHistory.Size = New System.Drawing.Size(606, 329)
@@ -129,7 +128,7 @@ Partial Class UseDataHistory
         'UseDataHistory
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(620, 460)
         Me.Controls.Add(Me.btnBlue)

@@ -66,7 +66,6 @@ Partial Class UseFragment
         Me.listFragments.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.listFragments.ForeColor = System.Drawing.Color.Black
         Me.listFragments.FormattingEnabled = True
-        Me.listFragments.ItemHeight = 25
         Me.listFragments.Location = New System.Drawing.Point(7, 9)
         Me.listFragments.Name = "listFragments"
         Me.listFragments.Size = New System.Drawing.Size(606, 329)
@@ -114,7 +113,7 @@ Partial Class UseFragment
         'UseFragment
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(620, 460)
         Me.Controls.Add(Me.labStatus)
