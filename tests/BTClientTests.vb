@@ -136,28 +136,6 @@ Public Class BTClientTests
         CallMember(form, "Form_KeyDown", form, New KeyEventArgs(key))
     End Sub
 
-    ' Runs the action; the modal dialog of type T it opens is handed to onDialog, which answers it
-    Private Shared Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal onDialog As Action(Of T))
-        Dim handled As Boolean = False
-        Dim watcher As New Windows.Forms.Timer With {.Interval = 100}
-        AddHandler watcher.Tick, Sub()
-                                     For Each dialog As T In Application.OpenForms.OfType(Of T).ToList
-                                         If dialog.Visible AndAlso Not handled Then
-                                             handled = True
-                                             onDialog(dialog)
-                                         End If
-                                     Next
-                                 End Sub
-        watcher.Start()
-        Try
-            action()
-        Finally
-            watcher.Stop()
-            watcher.Dispose()
-        End Try
-        Assert.True(handled)
-    End Sub
-
     ' Opens the torrent status dialog on the shown torrent and clicks the button showing that action
     Private Sub ChooseStatusAction(ByVal action As String)
         WithDialog(Of TorrentStatus)(Sub() form.btnYellow.PerformClick(),

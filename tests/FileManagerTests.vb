@@ -50,26 +50,6 @@ Public Class FileManagerTests
         form.listFiles.SelectedIndex = Array.IndexOf(Lines, line)
     End Sub
 
-    ' Runs the action; when a dialog of that type opens meanwhile, answer acts on it as a user would
-    Private Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal answer As Action(Of T))
-        Dim watcher As New Timer With {.Interval = 100}
-        AddHandler watcher.Tick, Sub()
-                                     For Each f As T In Application.OpenForms.OfType(Of T).ToList
-                                         If f.Modal AndAlso f.Visible Then
-                                             watcher.Stop()
-                                             answer(f)
-                                         End If
-                                     Next
-                                 End Sub
-        watcher.Start()
-        Try
-            action()
-        Finally
-            watcher.Stop()
-            watcher.Dispose()
-        End Try
-    End Sub
-
     ' The name typed into the Rename dialog, and the dialog's start text and green caption
     Private Function AnswerName(ByVal action As Action, ByVal typed As String, Optional ByVal confirm As Boolean = True) As String
         Dim seen As String = ""

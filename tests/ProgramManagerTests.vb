@@ -2,31 +2,6 @@ Imports System.IO
 Imports Xunit
 Imports TenFootProgramManager
 
-' An X11 window manager on the test display while a test class runs: the program manager's minimise,
-' maximise, restore and activate are asked of it, as Windows' desktop does them itself.
-Public Class WindowManager
-    Implements IDisposable
-
-    Private openbox As Process
-
-    Public Sub New()
-        Dim started As String = Path.Combine(Path.GetTempPath, "openbox-started-" & Guid.NewGuid.ToString)
-        openbox = Process.Start(New ProcessStartInfo("sh", "-c ""exec openbox --sm-disable --startup 'touch " & started & "' >/dev/null 2>&1""") With {.UseShellExecute = False})
-        ' Ends at once when another window manager already runs on the display
-        Dim until As Date = Now.AddSeconds(10)
-        Do Until File.Exists(started) OrElse openbox.HasExited OrElse Now > until
-            Threading.Thread.Sleep(50)
-        Loop
-        File.Delete(started)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not openbox.HasExited Then openbox.Kill()
-        openbox.WaitForExit()
-    End Sub
-
-End Class
-
 ' The program manager (004), through its own Main form: its lists filled from the desktop's other windows,
 ' its commands chosen and carried out, its keys pressed.
 Public Class ProgramManagerTests

@@ -76,6 +76,28 @@ Public Module TestSupport
         Return seen
     End Function
 
+    ' Runs the action; the dialog of type T it opens is handed to onDialog, which answers it as a user would
+    Public Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal onDialog As Action(Of T))
+        Dim handled As Boolean = False
+        Dim watcher As New Timer With {.Interval = 100}
+        AddHandler watcher.Tick, Sub()
+                                     For Each dialog As T In Application.OpenForms.OfType(Of T).ToList
+                                         If dialog.Visible AndAlso Not handled Then
+                                             handled = True
+                                             onDialog(dialog)
+                                         End If
+                                     Next
+                                 End Sub
+        watcher.Start()
+        Try
+            action()
+        Finally
+            watcher.Stop()
+            watcher.Dispose()
+        End Try
+        Xunit.Assert.True(handled)
+    End Sub
+
     Private Function DialogText(ByVal f As Form) As String
         ' Mono's message box keeps its message in a private field
         Dim message As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -84,3 +106,28 @@ Public Module TestSupport
     End Function
 
 End Module
+
+' An X11 window manager on the test display while a test class runs: the programs' minimise,
+' maximise, restore and activate are asked of it, as Windows' desktop does them itself, and it activates their windows.
+Public Class WindowManager
+    Implements IDisposable
+
+    Private openbox As Process
+
+    Public Sub New()
+        Dim started As String = Path.Combine(Path.GetTempPath, "openbox-started-" & Guid.NewGuid.ToString)
+        openbox = Process.Start(New ProcessStartInfo("sh", "-c ""exec openbox --sm-disable --startup 'touch " & started & "' >/dev/null 2>&1""") With {.UseShellExecute = False})
+        ' Ends at once when another window manager already runs on the display
+        Dim until As Date = Now.AddSeconds(10)
+        Do Until File.Exists(started) OrElse openbox.HasExited OrElse Now > until
+            Threading.Thread.Sleep(50)
+        Loop
+        File.Delete(started)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not openbox.HasExited Then openbox.Kill()
+        openbox.WaitForExit()
+    End Sub
+
+End Class
