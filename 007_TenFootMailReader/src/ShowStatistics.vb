@@ -79,6 +79,7 @@ Public Class ShowStatistics
     Private Sub ShowStatistics_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim DefaultDialogFont As Font = labStatistics.Font
         Dim ButtonFont As Font = btnRed.Font
+        Dim DesignedMaximumSize As Size = labStatistics.MaximumSize
 
         RegionaliseButton(btnRed, "showStatisticsRed")
         RegionaliseButton(btnGreen, "showStatisticsGreen")
@@ -98,6 +99,8 @@ Public Class ShowStatistics
             Me.Scale(ResizeToWidth)
             ScaleFactor = Me.Width / 620
         End If
+        ' Windows' Scale grows the label's maximum size with the form; Mono's leaves it as designed
+        labStatistics.MaximumSize = New Size(CInt(DesignedMaximumSize.Width * ScaleFactor), CInt(DesignedMaximumSize.Height * ScaleFactor))
         Me.Left = CType((Screen.GetWorkingArea(Me).Width - Me.Width) / 2, Integer)
         Me.Top = CType((Screen.GetWorkingArea(Me).Height - Me.Height) / 2, Integer)
         Me.Opacity = tfbSettings.GetIntegerSetting("showStatisticsOpacity", 100) / 100

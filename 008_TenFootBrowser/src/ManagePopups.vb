@@ -33,6 +33,7 @@ Public Class ManagePopups
         Dim FromFont As Font = labPopupStatus.Font
         Dim newFont As Font
         Dim baseFont As Font = btnRed.Font
+        Dim designedMaximumSize As Size = labPopupStatus.MaximumSize
 
         RegionaliseButton(btnRed, "managePopupsRed")
 
@@ -49,6 +50,8 @@ Public Class ManagePopups
             scaleFactor = Me.Width / DefaultWidth
         End If
 
+        ' Windows' Scale grows the label's maximum size with the form; Mono's leaves it as designed
+        labPopupStatus.MaximumSize = New Size(CInt(designedMaximumSize.Width * scaleFactor), CInt(designedMaximumSize.Height * scaleFactor))
         Me.Left = CInt((Screen.GetWorkingArea(Me).Width - Me.Width) / 2)
         Me.Top = CInt((Screen.GetWorkingArea(Me).Height - Me.Height) / 2)
 
