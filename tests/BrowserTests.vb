@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Net
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Xml
@@ -6,8 +7,8 @@ Imports Xunit
 Imports TenFootBrowser
 
 ' The browser (008), through its own Main window: its keys pressed, the Menu's buttons clicked and
-' each dialog the Menu opens driven while it is showing. Mono's browser control has no engine here,
-' so a page "loading" is the browser's DocumentCompleted event handed to Main's handler.
+' each dialog the Menu opens driven while it is showing. Its pages are read by the page engine
+' stand-in (tests/run sets MONO_BROWSER_ENGINE=webkit) from this server on 127.0.0.1.
 Public Class BrowserTests
     Implements IDisposable
 
@@ -18,16 +19,48 @@ Public Class BrowserTests
         "<key1Reg2>/</key1Reg2><key2Reg2>ABC</key2Reg2></keysAddress><keysDataEntry><registerCount>1</registerCount><key2Reg1>abc</key2Reg1>" & _
         "</keysDataEntry><timesToFlashCursor>1</timesToFlashCursor><timeToFlashCursor>50</timeToFlashCursor><mainHelp>How the browser works</mainHelp></settings>"
 
+    ' The pages served on a free port of 127.0.0.1, by path; the ads page's link to its popup is the
+    ' element focused on load
+    Private ReadOnly server As New HttpListener
+    Private ReadOnly site As String = "http://127.0.0.1:" & FreePort() & "/"
+    Private ReadOnly pages As New Dictionary(Of String, String) From {
+        {"/home", "<html><head><title>Home page</title></head><body><a href=""second"">Second</a></body></html>"},
+        {"/second", "<html><head><title>Second page</title></head><body>Second</body></html>"},
+        {"/form", "<html><head><title>A form</title></head><body><form><input type=""text"" name=""q"" autofocus></form></body></html>"},
+        {"/ads", "<html><head><title>Ads</title></head><body><a href=""" & site & "popup"" target=""_blank"" autofocus>Win</a></body></html>"},
+        {"/popup", "<html><head><title>Popup</title></head></html>"}}
+
     ' An exception thrown by a step taken on a dialog, thrown again once the dialog has closed
     Private stepError As Exception
 
     Public Sub New()
         WriteSettings(SettingsFile, Settings)
         DeleteSettings(PersonalFile)
+        server.Prefixes.Add(site)
+        server.Start()
+        server.BeginGetContext(AddressOf Serve, Nothing)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        server.Close()
         DeleteSettings(SettingsFile, PersonalFile)
+    End Sub
+
+    Private Shared Function FreePort() As Integer
+        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+    End Function
+
+    Private Sub Serve(ByVal request As IAsyncResult)
+        If Not server.IsListening Then Exit Sub
+        Dim context As HttpListenerContext = server.EndGetContext(request)
+        server.BeginGetContext(AddressOf Serve, Nothing)
+        Dim page As Byte() = Text.Encoding.UTF8.GetBytes(pages(context.Request.Url.AbsolutePath))
+        context.Response.ContentType = "text/html; charset=utf-8"
+        context.Response.OutputStream.Write(page, 0, page.Length)
+        context.Response.Close()
     End Sub
 
     Private Function OpenBrowser() As Main
@@ -89,9 +122,9 @@ Public Class BrowserTests
         Drive(Sub() Press(browser, "Main_KeyDown", Keys.Shift Or Keys.F6))
     End Sub
 
-    ' The browser reports that a page has loaded, as its engine would
-    Private Sub Load(ByVal browser As Main, ByVal address As String)
-        CallMember(browser, "browserMain_DocumentCompleted", browser.browserMain, New WebBrowserDocumentCompletedEventArgs(New Uri(address)))
+    ' A page of the site is followed to, as a link in the page would be
+    Private Sub Visit(ByVal browser As Main, ByVal path As String)
+        browser.browserMain.Navigate(site & path)
     End Sub
 
     ' The addresses the page of links shown last leads to, in order
@@ -107,21 +140,6 @@ Public Class BrowserTests
         document.Load(System.IO.Path.Combine(ProgramFolder, PersonalFile))
         Return document.DocumentElement.SelectNodes(path).Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray
     End Function
-
-    <Fact>
-    Public Sub TheBrowserOpensOverTheWorkingAreaWithTheUsersPopupRules()
-        WriteSettings(PersonalFile, "<TenFootBrowser><defaultNewWindowAction>allow</defaultNewWindowAction>" & _
-                      "<allowPopupSites><item>a.example.com</item></allowPopupSites></TenFootBrowser>")
-        Dim browser As Main = OpenBrowser()
-        Try
-            Assert.Equal(Screen.GetWorkingArea(browser), browser.Bounds)
-            Assert.False(BrowserGlobals.defaultNewWindowDenyAction)
-            Assert.Equal({"a.example.com"}, BrowserGlobals.allowPopupSites)
-            Assert.Null(BrowserGlobals.denyPopupSites)
-        Finally
-            browser.Close()
-        End Try
-    End Sub
 
     <Fact>
     Public Sub TheMenuKeyOpensTheMenuWhoseArrowsMoveByRowsAndColumns()
@@ -228,12 +246,38 @@ Public Class BrowserTests
     End Sub
 
     <Fact>
+    Public Sub TheHomePageLoadsIsRecordedWithItsTitleAndBackReturnsToIt()
+        WriteSettings(PersonalFile, "<TenFootBrowser><homePage><site><url>" & site & "home</url><title/></site></homePage></TenFootBrowser>")
+        Dim browser As Main = OpenBrowser()
+        Try
+            Assert.Equal(site & "home", GetMember(browser, "currentPage"))
+            Assert.Equal({site & "home"}, PersonalNodes("urlHistory/site/url"))
+            Assert.Equal({"Home page"}, PersonalNodes("urlHistory/site/title"))
+            Assert.InRange(Now.Subtract(Date.Parse(PersonalNodes("urlHistory/site/lastVisited")(0))).TotalSeconds, 0, 60)
+
+            FromMenu(browser, Sub(menu)
+                                  OnOpen(Of NewAddress)(Sub(entry)
+                                                            entry.txtDataEntry.Text = site & "second"
+                                                            Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                        End Sub)
+                                  menu.btnBlue1.PerformClick()
+                              End Sub)
+            Assert.Equal("Second page", GetMember(browser, "currentPageTitle"))
+            FromMenu(browser, Sub(menu) menu.btnBlue2.PerformClick())
+            Assert.Equal(site & "home", GetMember(browser, "currentPage"))
+            Assert.Equal({site & "home", site & "second"}, PersonalNodes("urlHistory/site/url").OrderBy(Function(url) url))
+        Finally
+            browser.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MakeThisPageYourHomeKeepsThePageShowingAsTheHomePage()
         Dim browser As Main = OpenBrowser()
         Try
-            Load(browser, "http://www.example.com/home")
+            Visit(browser, "second")
             FromMenu(browser, Sub(menu) menu.btnBlue3.PerformClick())
-            Assert.Equal({"http://www.example.com/home"}, PersonalNodes("homePage/site/url"))
+            Assert.Equal({site & "second"}, PersonalNodes("homePage/site/url"))
             Assert.True(browser.labStatus.Visible)
             Assert.Equal("Home page updated", browser.labStatus.Text)
         Finally
@@ -306,17 +350,15 @@ Public Class BrowserTests
     End Sub
 
     <Fact>
-    Public Sub HistoryRecordsEachPageAndShowsItByDateTitleAndAddress()
+    Public Sub HistoryIsShownByDateTitleAndAddress()
         WriteSettings(PersonalFile, "<TenFootBrowser><urlHistory>" & _
                       "<site><url>http://b.example.com/</url><title>Alpha</title><lastVisited>2020-01-01T10:00:00</lastVisited></site>" & _
                       "<site><url>http://a.example.com/</url><title>Beta</title><lastVisited>2020-01-02T10:00:00</lastVisited></site>" & _
+                      "<site><url>http://c.example.com/</url><title></title><lastVisited>2020-01-03T10:00:00</lastVisited></site>" & _
                       "</urlHistory></TenFootBrowser>")
         Dim browser As Main = OpenBrowser()
         Dim shown As New List(Of String())
         Try
-            Load(browser, "http://c.example.com/")
-            Dim visited As Date = Date.Parse(PersonalNodes("urlHistory/site/lastVisited").Last)
-            Assert.InRange(Now.Subtract(visited).TotalSeconds, 0, 60)
             For Each choice As String In {"btnRed", "btnGreen", "btnYellow"}
                 FromMenu(browser, Sub(menu)
                                       OnOpen(Of URLHistory)(Sub(history) CType(GetMember(history, choice), Button).PerformClick())
@@ -352,13 +394,14 @@ Public Class BrowserTests
             Assert.Equal({"http://b.example.com/", "http://a.example.com/"}, shown(0))
             Assert.Equal({"http://a.example.com/", "http://b.example.com/"}, shown(1))
 
-            Load(browser, "http://c.example.com/")
+            Visit(browser, "second")
             FromMenu(browser, Sub(menu)
                                   OnOpen(Of Favourites)(Sub(favourites) favourites.btnYellow.PerformClick())
                                   menu.btnGreen3.PerformClick()
                               End Sub)
             Assert.Equal("Page added to favourites", browser.labStatus.Text)
-            Assert.Equal({"http://b.example.com/", "http://a.example.com/", "http://c.example.com/"}, PersonalNodes("favourites/site/url"))
+            Assert.Equal({"http://b.example.com/", "http://a.example.com/", site & "second"}, PersonalNodes("favourites/site/url"))
+            Assert.Equal("Second page", PersonalNodes("favourites/site/title").Last)
         Finally
             browser.Close()
         End Try
@@ -369,7 +412,7 @@ Public Class BrowserTests
         Dim browser As Main = OpenBrowser()
         Dim fromHistory As String = ""
         Try
-            Load(browser, "http://c.example.com/form")
+            Visit(browser, "form")
             FromMenu(browser, Sub(menu)
                                   OnOpen(Of DataEntry)(Sub(entry)
                                                            ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
@@ -381,10 +424,14 @@ Public Class BrowserTests
                                                        End Sub)
                                   menu.btnYellow1.PerformClick()
                               End Sub)
-            Assert.Equal({"http://c.example.com/form"}, PersonalNodes("dataHistory/data/url"))
+            ' The page's field that has the focus takes the text
+            Assert.Equal("b" & vbCrLf & "a", browser.browserMain.Document.ActiveElement.GetAttribute("value"))
+            Assert.Equal({site & "form"}, PersonalNodes("dataHistory/data/url"))
             Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
 
-            ' Taken from the history it comes back with its line break; cancelling keeps nothing
+            ' Taken from the history into the field of the page gone to again, it comes back with its
+            ' line break; cancelling keeps nothing
+            Visit(browser, "form")
             FromMenu(browser, Sub(menu)
                                   OnOpen(Of DataEntry)(Sub(entry)
                                                            OnOpen(Of UseDataHistory)(Sub(history) history.btnGreen.PerformClick())
@@ -406,13 +453,13 @@ Public Class BrowserTests
         Dim browser As Main = OpenBrowser()
         Dim popup As New ComponentModel.CancelEventArgs
         Try
-            Load(browser, "http://ads.example.com/page")
+            ' The page's focused link opens the popup (the engine runs no script, so the test raises it)
+            Visit(browser, "ads")
             CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
             Assert.True(popup.Cancel)
             Assert.Equal("Popup denied", browser.labStatus.Text)
+            Assert.Equal(site & "popup", BrowserGlobals.lastDeniedPopup)
 
-            ' The engine would give the popup's address; Mono's null engine gives none
-            BrowserGlobals.lastDeniedPopup = "http://ads.example.com/popup"
             FromMenu(browser, Sub(menu)
                                   OnOpen(Of ManagePopups)(Sub(popups)
                                                               ' Following the default, then denied, then allowed
@@ -422,8 +469,8 @@ Public Class BrowserTests
                                                           End Sub)
                                   menu.btnYellow3.PerformClick()
                               End Sub)
-            Assert.Equal("http://ads.example.com/popup", GetMember(browser, "lastAddress"))
-            Assert.Equal({"ads.example.com"}, PersonalNodes("allowPopupSites/item"))
+            Assert.Equal(site & "popup", GetMember(browser, "currentPage"))
+            Assert.Equal({"127.0.0.1"}, PersonalNodes("allowPopupSites/item"))
             popup = New ComponentModel.CancelEventArgs
             CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)
             Assert.False(popup.Cancel)

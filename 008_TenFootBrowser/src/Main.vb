@@ -227,7 +227,8 @@ Public Class Main
     Private Sub browserMain_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles browserMain.DocumentCompleted
         If browserMain.Url IsNot Nothing AndAlso e.Url <> browserMain.Url Then Exit Sub
         currentPage = e.Url.ToString
-        currentPageTitle = browserMain.DocumentTitle
+        ' Under Mono, DocumentTitle reads only a document already asked for
+        currentPageTitle = browserMain.Document.Title
         ' Web pages go into the history (not the page of links, nor a blank page)
         If e.Url.Scheme = Uri.UriSchemeHttp OrElse e.Url.Scheme = Uri.UriSchemeHttps Then
             RecordVisit(currentPage, currentPageTitle)
