@@ -12,12 +12,7 @@ Imports MonoTorrent.Common
 Namespace MonoTorrent.Client
 
     Public Class EngineSettings
-        Public Property SavePath As String
-        Public Property ListenPort As Integer
-
         Public Sub New(ByVal savePath As String, ByVal listenPort As Integer)
-            Me.SavePath = savePath
-            Me.ListenPort = listenPort
         End Sub
     End Class
 
@@ -26,11 +21,9 @@ Namespace MonoTorrent.Client
 
         Private ReadOnly mManagers As New List(Of TorrentManager)
 
-        Public ReadOnly Property Settings As EngineSettings
         Public ReadOnly Property ConnectionManager As New ConnectionManager
 
         Public Sub New(ByVal settings As EngineSettings)
-            Me.Settings = settings
         End Sub
 
         Public Sub Register(ByVal manager As TorrentManager)
@@ -86,18 +79,12 @@ Namespace MonoTorrent.Client
 
     ' Limits in kB/s
     Public Class TorrentSettings
-        Public Property UploadSlots As Integer
-        Public Property MaxConnections As Integer
         Public Property MaxDownloadSpeed As Integer
         Public Property MaxUploadSpeed As Integer
-        Public Property FastResumeEnabled As Boolean
 
         Public Sub New(ByVal uploadSlots As Integer, ByVal maxConnections As Integer, ByVal maxDownloadSpeed As Integer, ByVal maxUploadSpeed As Integer, ByVal fastResumeEnabled As Boolean)
-            Me.UploadSlots = uploadSlots
-            Me.MaxConnections = maxConnections
             Me.MaxDownloadSpeed = maxDownloadSpeed
             Me.MaxUploadSpeed = maxUploadSpeed
-            Me.FastResumeEnabled = fastResumeEnabled
         End Sub
     End Class
 
@@ -115,20 +102,15 @@ Namespace MonoTorrent.Client
 
     ' The seed (Complete) and leecher (Incomplete) counts a tracker last reported
     Public Class Tracker
-        Public ReadOnly Property Uri As String
         Public ReadOnly Property Complete As Integer
         Public ReadOnly Property Incomplete As Integer
-
-        Friend Sub New(ByVal uri As String)
-            Me.Uri = uri
-        End Sub
     End Class
 
     Public Class TrackerManager
         Public ReadOnly Property CurrentTracker As Tracker
 
         Friend Sub New(ByVal torrent As Torrent)
-            If torrent.AnnounceUrls.Count > 0 Then CurrentTracker = New Tracker(torrent.AnnounceUrls(0))
+            If torrent.AnnounceUrls.Count > 0 Then CurrentTracker = New Tracker
         End Sub
     End Class
 

@@ -18,9 +18,7 @@ Namespace NATUPNPLib
     Public Interface IStaticPortMapping
         ReadOnly Property ExternalPort As Integer
         ReadOnly Property Protocol As String
-        ReadOnly Property InternalPort As Integer
         ReadOnly Property InternalClient As String
-        ReadOnly Property Enabled As Boolean
         ReadOnly Property Description As String
     End Interface
 
@@ -42,9 +40,7 @@ Namespace NATUPNPLib
 
         Public Property ExternalPort As Integer Implements IStaticPortMapping.ExternalPort
         Public Property Protocol As String Implements IStaticPortMapping.Protocol
-        Public Property InternalPort As Integer Implements IStaticPortMapping.InternalPort
         Public Property InternalClient As String Implements IStaticPortMapping.InternalClient
-        Public Property Enabled As Boolean Implements IStaticPortMapping.Enabled
         Public Property Description As String Implements IStaticPortMapping.Description
     End Class
 
@@ -57,8 +53,8 @@ Namespace NATUPNPLib
         Public Function Add(ByVal lExternalPort As Integer, ByVal bstrProtocol As String, ByVal lInternalPort As Integer, ByVal bstrInternalClient As String, ByVal bEnabled As Boolean, ByVal bstrDescription As String) As IStaticPortMapping Implements IStaticPortMappingCollection.Add
             SyncLock mItems
                 mItems.RemoveAll(Function(m) m.ExternalPort = lExternalPort AndAlso m.Protocol = bstrProtocol)
-                Dim mapping As New StaticPortMapping With {.ExternalPort = lExternalPort, .Protocol = bstrProtocol, .InternalPort = lInternalPort,
-                    .InternalClient = bstrInternalClient, .Enabled = bEnabled, .Description = bstrDescription}
+                Dim mapping As New StaticPortMapping With {.ExternalPort = lExternalPort, .Protocol = bstrProtocol,
+                    .InternalClient = bstrInternalClient, .Description = bstrDescription}
                 mItems.Add(mapping)
                 Return mapping
             End SyncLock
