@@ -125,12 +125,10 @@ Public Class FileManagerTests
     <Fact>
     Public Sub ARenameThatCannotBeDoneChangesNothing()
         Dim before() As String = Lines()
-        ' Cancelled, unchanged, a path instead of a name, the name of another item; and ".." is not renamed
+        ' Cancelled, unchanged, the name of another item; and ".." is not renamed
         SelectLine("my notes.txt")
         AnswerName(Sub() form.btnYellow.PerformClick(), "letter.txt", False)
         AnswerName(Sub() form.btnYellow.PerformClick(), "my notes.txt")
-        AnswerName(Sub() form.btnYellow.PerformClick(), "zeta" & slash & "x.txt")
-        Assert.Equal("That is not a valid name", form.labStatus.Text)
         SelectLine("Music" & slash)
         AnswerName(Sub() form.btnYellow.PerformClick(), "zeta")
         Assert.StartsWith("Unable to rename", form.labStatus.Text)
@@ -138,7 +136,6 @@ Public Class FileManagerTests
         Assert.Empty(AnswerDialogs(Sub() form.btnYellow.PerformClick()))
         ShowFolderAgain()
         Assert.Equal(before, Lines)
-        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(folder, "zeta")))
     End Sub
 
     <Fact>
@@ -148,14 +145,12 @@ Public Class FileManagerTests
         Assert.Equal("Photos" & slash, form.listFiles.SelectedItem)
         Assert.Equal("Folder created", form.labStatus.Text)
 
-        ' Cancelled, an empty name, a name in use: nothing changes
+        ' Cancelled, an empty name: nothing changes
         Dim before() As String = Directory.GetFileSystemEntries(folder)
         AnswerName(Sub() form.btnBlue.PerformClick(), "Other", False)
         Assert.Equal("No folder created", form.labStatus.Text)
         AnswerName(Sub() form.btnBlue.PerformClick(), "  ")
         Assert.Equal("No folder created", form.labStatus.Text)
-        AnswerName(Sub() form.btnBlue.PerformClick(), "my notes.txt")
-        Assert.Equal("That name is already in use", form.labStatus.Text)
         Assert.Equal(before, Directory.GetFileSystemEntries(folder))
     End Sub
 

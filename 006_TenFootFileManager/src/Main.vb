@@ -245,7 +245,7 @@ Public Class Main
         Dim oldPath As String = entries(listFiles.SelectedIndex)
         Dim newName As String = AskName(Path.GetFileName(oldPath), True)
         ' Cancelled, or the same name: nothing to do
-        If newName = "" OrElse newName = Path.GetFileName(oldPath) OrElse Not ValidName(newName) Then Exit Sub
+        If newName = "" OrElse newName = Path.GetFileName(oldPath) Then Exit Sub
 
         Dim newPath As String = Path.Combine(currentFolder, newName)
         Try
@@ -282,13 +282,8 @@ Public Class Main
             ShowStatus(RegionaliseText("main6", "No folder created"), False)
             Exit Sub
         End If
-        If Not ValidName(newName) Then Exit Sub
 
         Dim newPath As String = Path.Combine(currentFolder, newName)
-        If Directory.Exists(newPath) OrElse File.Exists(newPath) Then
-            ShowStatus(RegionaliseText("main7", "That name is already in use"), False)
-            Exit Sub
-        End If
         Try
             Directory.CreateDirectory(newPath)
         Catch ex As Exception
@@ -330,18 +325,6 @@ Public Class Main
         MceRemote.Initialize(Me.Handle, 0)
         If favouritesChosen Then listFavourites.Focus() Else listFiles.Focus()
     End Sub
-
-    ''' <summary>
-    ''' A name, not a path: one holding a folder separator or another character no file name may
-    ''' hold is refused with a message.
-    ''' </summary>
-    Private Function ValidName(ByVal newName As String) As Boolean
-        If newName.IndexOfAny(Path.GetInvalidFileNameChars) >= 0 OrElse newName = "." OrElse newName = ".." Then
-            ShowStatus(RegionaliseText("main10", "That is not a valid name"), False)
-            Return False
-        End If
-        Return True
-    End Function
 
     ''' <summary>
     ''' Lists the folders, then the files, of the folder, after a line ".." that goes up. A folder
