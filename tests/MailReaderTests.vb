@@ -5,9 +5,7 @@ Imports Xunit
 
 ' The mail reader (007), through its own forms as the program joins them, against the POP3 server that
 ' tests/pop3server.sh starts on 127.0.0.1:11110 (user tester, three test mails; .ci/run starts it). The modal forms the program
-' opens one inside another are worked by Drive: each step waits for its form to be the newest and ready,
-' then acts on it. A window manager would activate each new form; there is none under Xvfb, so Drive
-' raises Activated itself, once a form.
+' opens one after another, or one inside another, are answered through WithDialog.
 Public Class MailReaderTests
     Implements IDisposable
 
@@ -67,67 +65,12 @@ Public Class MailReaderTests
         Press(form, Keys.Enter)
     End Sub
 
-    Private Class [Step]
-        Public Form As Type
-        Public Ready As Func(Of Form, Boolean)
-        Public Act As Action(Of Form)
-    End Class
-
-    ' A step for the newest form when it is a T and ready
-    Private Shared Function Upon(Of T As Form)(ByVal act As Action(Of T), Optional ByVal ready As Func(Of T, Boolean) = Nothing) As [Step]
-        Return New [Step] With {.Form = GetType(T), .Ready = Function(f) ready Is Nothing OrElse ready(CType(f, T)), .Act = Sub(f) act(CType(f, T))}
-    End Function
-
-    ' A step for the entry form that asks for the named element
-    Private Shared Function Entry(ByVal name As String, ByVal act As Action(Of FormEntry)) As [Step]
-        Return Upon(act, Function(f) f.FormElelementName = name)
-    End Function
-
-    ' Runs the action; meanwhile the steps act in turn on the forms it opens. A modal form left waiting more
-    ' than 10 seconds is cancelled, so that nothing hangs. Returns how many steps were not taken.
-    Private Shared Function Drive(ByVal action As Action, ByVal ParamArray steps() As [Step]) As Integer
-        Dim queue As New Queue(Of [Step])(steps)
-        Dim activated As New List(Of Form)
-        Dim failure As Exception = Nothing
-        Dim waitingSince As Date = Now
-        Dim watcher As New Timer With {.Interval = 50}
-        AddHandler watcher.Tick,
-            Sub()
-                Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
-                If top Is Nothing Then Exit Sub
-                Try
-                    If Not activated.Contains(top) Then
-                        activated.Add(top)
-                        CallMember(top, "OnActivated", EventArgs.Empty)
-                    End If
-                    If failure Is Nothing AndAlso queue.Count > 0 AndAlso top.GetType Is queue.Peek.Form AndAlso queue.Peek.Ready(top) Then
-                        ' Acted on outside the tick: a timer does not tick again while its tick runs
-                        Dim act As Action(Of Form) = queue.Dequeue.Act
-                        waitingSince = Now
-                        top.BeginInvoke(New Action(Sub()
-                                                       Try
-                                                           act(top)
-                                                       Catch ex As Exception
-                                                           If failure Is Nothing Then failure = ex
-                                                       End Try
-                                                   End Sub))
-                    ElseIf top.Modal AndAlso Now > waitingSince.AddSeconds(10) Then
-                        waitingSince = Now
-                        If TypeOf top Is FormEntry Then CType(top, FormEntry).btnRed.PerformClick() Else top.Close()
-                    End If
-                Catch ex As Exception
-                    If failure Is Nothing Then failure = ex
-                End Try
-            End Sub
-        watcher.Start()
-        Try
-            action()
-        Finally
-            watcher.Stop()
-            watcher.Dispose()
-        End Try
-        If failure IsNot Nothing Then Throw New Exception("A step failed", failure)
-        Return queue.Count
+    ' Answers the entry form, which must ask for the named element
+    Private Shared Function Entry(ByVal name As String, ByVal act As Action(Of FormEntry)) As Action(Of FormEntry)
+        Return Sub(f)
+                   Assert.Equal(name, f.FormElelementName)
+                   act(f)
+               End Sub
     End Function
 
     ' The numbers of the mails left on the server
@@ -163,12 +106,12 @@ Public Class MailReaderTests
         Dim form As TenFootMailReader.Main = OpenMain()
         Dim typed As String = "", backAt As String = "", portRefused As String = "", statistics As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() form.btnYellow.PerformClick(), Entry("title", Sub(f) f.btnRed.PerformClick())))
+            WithDialog(Sub() form.btnYellow.PerformClick(), Entry("title", Sub(f) f.btnRed.PerformClick()))
             Assert.Equal("Account update cancelled", form.labStatus.Text)
             Assert.Equal({"No accounts defined yet"}, Items(form.listEmailAccounts))
 
             ' Multi-tap: PageUp to the capitals, T; back to the small letters, e (3 twice), s (7 four times), t
-            Assert.Equal(0, Drive(Sub() form.btnYellow.PerformClick(),
+            WithDialog(Sub() form.btnYellow.PerformClick(),
                 Entry("title", Sub(f)
                                    Press(f, Keys.PageUp, Keys.D8, Keys.PageDown, Keys.D3, Keys.D3, Keys.D7, Keys.D7, Keys.D7, Keys.D7, Keys.D8)
                                    typed = f.txtDataEntry.Text
@@ -188,7 +131,7 @@ Public Class MailReaderTests
                                   portRefused = f.ErrorMessage
                                   Answer(f, "11110")
                               End Sub),
-                Entry("protectionPassword", Sub(f) Answer(f, "1234"))))
+                Entry("protectionPassword", Sub(f) Answer(f, "1234")))
             Assert.Equal("Test", typed)
             Assert.Equal("Test", backAt)
             Assert.Equal("Invalid port number", portRefused)
@@ -198,14 +141,13 @@ Public Class MailReaderTests
             ' The program started again asks for the protection password
             form.Close()
             form = OpenMain()
-            Assert.Equal(0, Drive(Sub() form.btnGreen.PerformClick(), Entry("authenticate", Sub(f) Answer(f, "4321"))))
+            WithDialog(Sub() form.btnGreen.PerformClick(), Entry("authenticate", Sub(f) Answer(f, "4321")))
             Assert.Equal("Invalid password", form.labStatus.Text)
-            Assert.Equal(0, Drive(Sub() form.btnGreen.PerformClick(),
-                Entry("authenticate", Sub(f) Answer(f, "1234")),
-                Upon(Of ShowStatistics)(Sub(f)
-                                            statistics = f.labStatistics.Text
-                                            f.btnRed.PerformClick()
-                                        End Sub, Function(f) f.btnGreen.Visible)))
+            WithDialog(Of ShowStatistics)(Sub() WithDialog(Sub() form.btnGreen.PerformClick(), Entry("authenticate", Sub(f) Answer(f, "1234"))),
+                                          Sub(f)
+                                              statistics = f.labStatistics.Text
+                                              f.btnRed.PerformClick()
+                                          End Sub)
             Assert.Contains("Number of Emails: 3", statistics)
         Finally
             form.Close()
@@ -218,7 +160,7 @@ Public Class MailReaderTests
         Dim form As TenFootMailReader.Main = OpenMain()
         Dim kept As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() form.btnBlue.PerformClick(),
+            WithDialog(Sub() form.btnBlue.PerformClick(),
                 Entry("changeAccount", Sub(f) Press(f, Keys.Enter)),
                 Entry("title", Sub(f) Answer(f, "Renamed")),
                 Entry("address", Sub(f) Press(f, Keys.Enter)),
@@ -229,7 +171,7 @@ Public Class MailReaderTests
                                   End Sub),
                 Entry("useSSL", Sub(f) Press(f, Keys.Enter)),
                 Entry("port", Sub(f) Press(f, Keys.Enter)),
-                Entry("protectionPassword", Sub(f) Press(f, Keys.Enter))))
+                Entry("protectionPassword", Sub(f) Press(f, Keys.Enter)))
             Assert.Equal("Keep existing password", kept)
             Assert.Equal({"Renamed"}, Items(form.listEmailAccounts))
             Assert.Equal("Account updated", form.labStatus.Text)
@@ -239,7 +181,7 @@ Public Class MailReaderTests
             Assert.True(Module1.Decrypt(saved.SelectSingleNode("//account/password").InnerText, password, "jW0vQsPKK7na*l"))
             Assert.Equal("tenfoot", password)
 
-            Assert.Equal(0, Drive(Sub() form.btnBlue.PerformClick(), Entry("changeAccount", Sub(f) Press(f, Keys.D2, Keys.Enter))))
+            WithDialog(Sub() form.btnBlue.PerformClick(), Entry("changeAccount", Sub(f) Press(f, Keys.D2, Keys.Enter)))
             Assert.Equal("Account deleted", form.labStatus.Text)
             Assert.Equal({"No accounts defined yet"}, Items(form.listEmailAccounts))
         Finally
@@ -254,29 +196,23 @@ Public Class MailReaderTests
         Dim form As TenFootMailReader.Main = OpenMain()
         Dim statistics As String = "", subjects() As String = Nothing, second As String = "", third As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() form.btnGreen.PerformClick(),
-                Upon(Of ShowStatistics)(Sub(f)
-                                            statistics = f.labStatistics.Text
-                                            Press(f, Keys.Enter)
-                                        End Sub, Function(f) f.btnGreen.Visible),
-                Upon(Of ShowTitles)(Sub(f)
-                                        subjects = Items(f.listEmailTitles)
-                                        f.listEmailTitles.SelectedIndex = 1
-                                        Press(f, Keys.Enter)
-                                    End Sub),
-                Upon(Of ShowText)(Sub(f)
-                                      second = f.txtText.Text
-                                      Press(f, Keys.Enter)
-                                  End Sub),
-                Upon(Of ShowTitles)(Sub(f)
-                                        f.listEmailTitles.SelectedIndex = 2
-                                        Press(f, Keys.Enter)
-                                    End Sub),
-                Upon(Of ShowText)(Sub(f)
-                                      third = f.txtText.Text
-                                      Press(f, Keys.Enter)
-                                  End Sub),
-                Upon(Of ShowTitles)(Sub(f) f.btnRed.PerformClick())))
+            WithDialog(Of ShowStatistics)(Sub() form.btnGreen.PerformClick(), Sub(s)
+                statistics = s.labStatistics.Text
+                WithDialog(Of ShowTitles)(Sub() Press(s, Keys.Enter), Sub(t)
+                    subjects = Items(t.listEmailTitles)
+                    t.listEmailTitles.SelectedIndex = 1
+                    WithDialog(Of ShowText)(Sub() Press(t, Keys.Enter), Sub(f)
+                        second = f.txtText.Text
+                        Press(f, Keys.Enter)
+                    End Sub)
+                    t.listEmailTitles.SelectedIndex = 2
+                    WithDialog(Of ShowText)(Sub() Press(t, Keys.Enter), Sub(f)
+                        third = f.txtText.Text
+                        Press(f, Keys.Enter)
+                    End Sub)
+                    t.btnRed.PerformClick()
+                End Sub)
+            End Sub)
             Assert.Equal("Test server" & vbCrLf & vbCrLf & "Number of Emails: 3" & vbCrLf & "Total size: 1,157", statistics)
             Assert.Equal({"Welcome to the test server", "Grüße aus Köln", "Report with an attachment"}, subjects)
             Dim sent As Date = New DateTimeOffset(2023, 11, 15, 9, 30, 0, TimeSpan.FromHours(1)).LocalDateTime
@@ -300,17 +236,17 @@ Public Class MailReaderTests
         Dim form As TenFootMailReader.Main = OpenMain()
         Dim marked() As String = Nothing, yellow As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() form.btnGreen.PerformClick(),
-                Upon(Of ShowStatistics)(Sub(f) f.btnGreen.PerformClick(), Function(f) f.btnGreen.Visible),
-                Upon(Of ShowTitles)(Sub(f)
-                                        f.listEmailTitles.SelectedIndex = 2
-                                        Press(f, Keys.Left, Keys.Right)
-                                        f.listEmailTitles.SelectedIndex = 1
-                                        Press(f, Keys.Left)
-                                        yellow = f.btnYellow.Text
-                                        marked = Items(f.listEmailTitles)
-                                        Press(f, Keys.Escape)
-                                    End Sub)))
+            WithDialog(Of ShowStatistics)(Sub() form.btnGreen.PerformClick(), Sub(s)
+                WithDialog(Of ShowTitles)(Sub() s.btnGreen.PerformClick(), Sub(f)
+                    f.listEmailTitles.SelectedIndex = 2
+                    Press(f, Keys.Left, Keys.Right)
+                    f.listEmailTitles.SelectedIndex = 1
+                    Press(f, Keys.Left)
+                    yellow = f.btnYellow.Text
+                    marked = Items(f.listEmailTitles)
+                    Press(f, Keys.Escape)
+                End Sub)
+            End Sub)
             Assert.Equal({"Welcome to the test server", "<Delete>Grüße aus Köln", "Report with an attachment"}, marked)
             Assert.Equal("Unmark highlighted for deletion", yellow)
             Assert.True(PumpUntil(Function() MailsOnServer.Length = 2))
@@ -328,27 +264,25 @@ Public Class MailReaderTests
         Dim size As Single, offered As String = "", offeredAfterToggle As String = ""
         Dim nextSize As Single, nextWraps As Boolean = True, nextOffered As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() form.btnGreen.PerformClick(),
-                Upon(Of ShowStatistics)(Sub(f) f.btnGreen.PerformClick(), Function(f) f.btnGreen.Visible),
-                Upon(Of ShowTitles)(Sub(f) Press(f, Keys.Enter)),
-                Upon(Of ShowText)(Sub(f)
-                                      size = f.txtText.Font.SizeInPoints
-                                      offered = f.btnGreen.Text
-                                      Press(f, Keys.Add, Keys.F3 Or Keys.Shift)
-                                      offeredAfterToggle = f.btnGreen.Text
-                                      Press(f, Keys.Escape)
-                                  End Sub),
-                Upon(Of ShowTitles)(Sub(f)
-                                        f.listEmailTitles.SelectedIndex = 1
-                                        Press(f, Keys.Enter)
-                                    End Sub),
-                Upon(Of ShowText)(Sub(f)
-                                      nextSize = f.txtText.Font.SizeInPoints
-                                      nextWraps = f.txtText.WordWrap
-                                      nextOffered = f.btnGreen.Text
-                                      Press(f, Keys.Enter)
-                                  End Sub),
-                Upon(Of ShowTitles)(Sub(f) f.btnRed.PerformClick())))
+            WithDialog(Of ShowStatistics)(Sub() form.btnGreen.PerformClick(), Sub(s)
+                WithDialog(Of ShowTitles)(Sub() s.btnGreen.PerformClick(), Sub(t)
+                    WithDialog(Of ShowText)(Sub() Press(t, Keys.Enter), Sub(f)
+                        size = f.txtText.Font.SizeInPoints
+                        offered = f.btnGreen.Text
+                        Press(f, Keys.Add, Keys.F3 Or Keys.Shift)
+                        offeredAfterToggle = f.btnGreen.Text
+                        Press(f, Keys.Escape)
+                    End Sub)
+                    t.listEmailTitles.SelectedIndex = 1
+                    WithDialog(Of ShowText)(Sub() Press(t, Keys.Enter), Sub(f)
+                        nextSize = f.txtText.Font.SizeInPoints
+                        nextWraps = f.txtText.WordWrap
+                        nextOffered = f.btnGreen.Text
+                        Press(f, Keys.Enter)
+                    End Sub)
+                    t.btnRed.PerformClick()
+                End Sub)
+            End Sub)
             Assert.Equal("Do not wrap text", offered)
             Assert.Equal("Wrap text", offeredAfterToggle)
             Assert.Equal(size + 2, nextSize)
@@ -364,11 +298,10 @@ Public Class MailReaderTests
         Dim form As TenFootMailReader.Main = OpenMain()
         Dim shown As String = ""
         Try
-            Assert.Equal(0, Drive(Sub() Press(form, Keys.F1),
-                Upon(Of Help)(Sub(f)
-                                  shown = f.txtHelp.Text
-                                  CallMember(f, "txtHelp_PreviewKeyDown", f.txtHelp, New PreviewKeyDownEventArgs(Keys.Escape))
-                              End Sub)))
+            WithDialog(Of Help)(Sub() Press(form, Keys.F1), Sub(f)
+                                                                shown = f.txtHelp.Text
+                                                                CallMember(f, "txtHelp_PreviewKeyDown", f.txtHelp, New PreviewKeyDownEventArgs(Keys.Escape))
+                                                            End Sub)
             Assert.StartsWith("Ten Foot Mail Reader", shown)
             Assert.Contains("Yellow (Shift+F4): add an account", shown)
         Finally

@@ -76,15 +76,17 @@ Public Module TestSupport
         Return seen
     End Function
 
-    ' Runs the action; the dialog of type T it opens is handed to onDialog, which answers it as a user would
-    Public Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal onDialog As Action(Of T))
-        Dim handled As Boolean = False
+    ' Runs the action; the dialogs of type T it opens are handed in turn to the onDialogs, which answer them as a
+    ' user would. Each is activated first, as a window manager would do it (there is none in most tests).
+    Public Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal ParamArray onDialogs() As Action(Of T))
+        Dim handled As New List(Of T)
         Dim watcher As New Timer With {.Interval = 100}
         AddHandler watcher.Tick, Sub()
                                      For Each dialog As T In Application.OpenForms.OfType(Of T).ToList
-                                         If dialog.Visible AndAlso Not handled Then
-                                             handled = True
-                                             onDialog(dialog)
+                                         If dialog.Visible AndAlso Not handled.Contains(dialog) AndAlso handled.Count < onDialogs.Length Then
+                                             handled.Add(dialog)
+                                             CallMember(dialog, "OnActivated", EventArgs.Empty)
+                                             onDialogs(handled.Count - 1)(dialog)
                                          End If
                                      Next
                                  End Sub
@@ -95,7 +97,7 @@ Public Module TestSupport
             watcher.Stop()
             watcher.Dispose()
         End Try
-        Xunit.Assert.True(handled)
+        Xunit.Assert.Equal(onDialogs.Length, handled.Count)
     End Sub
 
     Private Function DialogText(ByVal f As Form) As String
