@@ -8,12 +8,6 @@ Public Class LauncherTests
     Implements IClassFixture(Of WindowManager), IDisposable
 
     Private Declare Function SetThreadExecutionState Lib "kernel32" (ByVal esFlags As Integer) As Integer
-    <Runtime.InteropServices.DllImport("user32", EntryPoint:="FindWindowA")>
-    Private Shared Function FindWindow(ByVal className As String, ByVal title As String) As IntPtr
-    End Function
-    <Runtime.InteropServices.DllImport("user32")>
-    Private Shared Function IsWindowVisible(ByVal hWnd As IntPtr) As Boolean
-    End Function
 
     Private ReadOnly before As List(Of Integer) = Running("PortTest.exe")
 

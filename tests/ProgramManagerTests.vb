@@ -8,12 +8,6 @@ Public Class ProgramManagerTests
     Implements IClassFixture(Of WindowManager)
 
     Private Const PersonalSettings As String = "Personal.TenFootProgramManagerSettings.xml"
-    <Runtime.InteropServices.DllImport("user32", EntryPoint:="FindWindowA")>
-    Private Shared Function FindWindow(ByVal className As String, ByVal title As String) As IntPtr
-    End Function
-    <Runtime.InteropServices.DllImport("user32")>
-    Private Shared Function IsWindowVisible(ByVal hWnd As IntPtr) As Boolean
-    End Function
 
     ' Waits until the window manager shows a window of that title
     Private Function Shown(ByVal title As String, Optional ByVal milliseconds As Integer = 5000) As Boolean

@@ -52,6 +52,14 @@ Public Module TestSupport
         Return target.GetType.GetMethod(name, flags).Invoke(target, args)
     End Function
 
+    ' The window of that title on the display (the user32 stand-in), and whether it is shown
+    <Runtime.InteropServices.DllImport("user32", EntryPoint:="FindWindowA")>
+    Public Function FindWindow(ByVal className As String, ByVal title As String) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("user32")>
+    Public Function IsWindowVisible(ByVal hWnd As IntPtr) As Boolean
+    End Function
+
     ' Runs the action; each modal dialog that opens meanwhile is answered with the result
     ' and closed. Returns the text each dialog showed (a message box's message, or a form's title).
     Public Function AnswerDialogs(ByVal action As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
