@@ -213,10 +213,10 @@ Public Class MailReaderTests
                     t.btnRed.PerformClick()
                 End Sub)
             End Sub)
-            Assert.Equal("Test server" & vbCrLf & vbCrLf & "Number of Emails: 3" & vbCrLf & "Total size: 1,157", statistics)
+            Assert.Equal("Test server" & vbCrLf & vbCrLf & "Number of Emails: 3" & vbCrLf & "Total size: 1,162", statistics)
             Assert.Equal({"Welcome to the test server", "Grüße aus Köln", "Report with an attachment"}, subjects)
             Dim sent As Date = New DateTimeOffset(2023, 11, 15, 9, 30, 0, TimeSpan.FromHours(1)).LocalDateTime
-            Assert.StartsWith("From: ""Jürgen Müller"" <juergen@example.com>" & vbCrLf &
+            Assert.StartsWith("From: ""Sender aus Zürich"" <greetings@example.com>" & vbCrLf &
                               "Sent: " & sent.ToLongDateString & " " & sent.ToLongTimeString & vbCrLf &
                               "To: tester@example.com" & vbCrLf & vbCrLf &
                               "Subject: Grüße aus Köln" & vbCrLf & vbCrLf &

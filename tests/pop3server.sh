@@ -54,7 +54,7 @@ Hello from the test POP3 server.
 This is the first test mail.
 EOF
 mail 1700000002 <<'EOF'
-From: =?UTF-8?Q?J=C3=BCrgen_M=C3=BCller?= <juergen@example.com>
+From: =?UTF-8?Q?Sender_aus_Z=C3=BCrich?= <greetings@example.com>
 To: tester@example.com
 Subject: =?UTF-8?Q?Gr=C3=BC=C3=9Fe_aus_K=C3=B6ln?=
 Date: Wed, 15 Nov 2023 09:30:00 +0100
@@ -66,7 +66,7 @@ Content-Transfer-Encoding: quoted-printable
 Sch=C3=B6ne Gr=C3=BC=C3=9Fe, das kostet 10 =E2=82=AC.
 EOF
 mail 1700000003 <<'EOF'
-From: Claire <claire@example.com>
+From: Reporter <reporter@example.com>
 To: tester@example.com
 Subject: Report with an attachment
 Date: Thu, 16 Nov 2023 18:00:00 +0000
