@@ -71,6 +71,21 @@ Public Class ProgramManagerTests
         End Try
     End Sub
 
+    ' xdotool renames a window with a _NET_WM_NAME that is not UTF-8 text: its WM_NAME is the title then
+    <Fact>
+    Public Sub AWindowRenamedByAnotherProgramIsListedByItsNewTitle()
+        Dim window As Form = OpenWindow("Program manager test window")
+        Dim manager As Main = Nothing
+        Try
+            Process.Start("xdotool", "search --name ""^Program manager test window$"" set_window --name ""Renamed test window""").WaitForExit()
+            manager = OpenProgramManager()
+            Assert.Contains("Renamed test window", manager.listWindows.Items.Cast(Of String))
+        Finally
+            If manager IsNot Nothing Then CloseProgramManager(manager)
+            window.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MinimiseSaysSoAndActivateBringsTheWindowBackToTheFront()
         Dim window As Form = OpenWindow("Program manager test window")

@@ -153,12 +153,14 @@ static Window *TopLevels(unsigned int *count)
     return list;
 }
 
-/* The title in UTF-8 (Mono's "ANSI" here): _NET_WM_NAME, else WM_NAME. Freed by the caller. */
+/* The title in UTF-8 (Mono's "ANSI" here): _NET_WM_NAME when it holds UTF-8 text, else WM_NAME (a
+   _NET_WM_NAME of another type, as xdotool writes it, gives no text). Freed by the caller. */
 static char *Title(Window w)
 {
     unsigned long n; char *title = NULL;
     unsigned char *name = Property(w, "_NET_WM_NAME", A("UTF8_STRING"), &n);
-    if (name) { title = strndup((char *)name, n); XFree(name); return title; }
+    if (name && n > 0) { title = strndup((char *)name, n); XFree(name); return title; }
+    if (name) XFree(name);
     XTextProperty text; char **list = NULL; int listCount = 0;
     if (XGetWMName(dpy, w, &text)) {
         if (Xutf8TextPropertyToTextList(dpy, &text, &list, &listCount) >= Success && listCount > 0 && list)
