@@ -8,12 +8,6 @@ Public Class ProgramManagerTests
     Implements IClassFixture(Of WindowManager)
 
     Private Const PersonalSettings As String = "Personal.TenFootProgramManagerSettings.xml"
-    <Runtime.InteropServices.DllImport("user32", EntryPoint:="FindWindowA")>
-    Private Shared Function FindWindow(ByVal className As String, ByVal title As String) As IntPtr
-    End Function
-    <Runtime.InteropServices.DllImport("user32")>
-    Private Shared Function IsWindowVisible(ByVal hWnd As IntPtr) As Boolean
-    End Function
 
     ' Waits until the window manager shows a window of that title
     Private Function Shown(ByVal title As String, Optional ByVal milliseconds As Integer = 5000) As Boolean
@@ -74,6 +68,21 @@ Public Class ProgramManagerTests
             CloseProgramManager(manager)
             first.Close()
             second.Close()
+        End Try
+    End Sub
+
+    ' xdotool renames a window with a _NET_WM_NAME that is not UTF-8 text: its WM_NAME is the title then
+    <Fact>
+    Public Sub AWindowRenamedByAnotherProgramIsListedByItsNewTitle()
+        Dim window As Form = OpenWindow("Program manager test window")
+        Dim manager As Main = Nothing
+        Try
+            Process.Start("xdotool", "search --name ""^Program manager test window$"" set_window --name ""Renamed test window""").WaitForExit()
+            manager = OpenProgramManager()
+            Assert.Contains("Renamed test window", manager.listWindows.Items.Cast(Of String))
+        Finally
+            If manager IsNot Nothing Then CloseProgramManager(manager)
+            window.Close()
         End Try
     End Sub
 
