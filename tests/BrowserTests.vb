@@ -17,7 +17,7 @@ Public Class BrowserTests
     Private Const Settings As String = "<settings><keyCycleInterval>60000</keyCycleInterval><timeToShowStatus>100</timeToShowStatus>" & _
         "<keysAddress><registerCount>2</registerCount><key1Reg1>.</key1Reg1><key2Reg1>abc</key2Reg1><key3Reg1>def</key3Reg1>" & _
         "<key1Reg2>/</key1Reg2><key2Reg2>ABC</key2Reg2></keysAddress><keysDataEntry><registerCount>1</registerCount><key2Reg1>abc</key2Reg1>" & _
-        "</keysDataEntry><timesToFlashCursor>1</timesToFlashCursor><timeToFlashCursor>50</timeToFlashCursor><mainHelp>How the browser works</mainHelp></settings>"
+        "</keysDataEntry><timesToFlashCursor>1</timesToFlashCursor><timeToFlashCursor>300</timeToFlashCursor><mainHelp>How the browser works</mainHelp></settings>"
 
     ' The pages served on a free port of 127.0.0.1, by path; the ads page's link to its popup is the
     ' element focused on load
@@ -29,9 +29,6 @@ Public Class BrowserTests
         {"/form", "<html><head><title>A form</title></head><body><form><input type=""text"" name=""q"" autofocus></form></body></html>"},
         {"/ads", "<html><head><title>Ads</title></head><body><a href=""" & site & "popup"" target=""_blank"" autofocus>Win</a></body></html>"},
         {"/popup", "<html><head><title>Popup</title></head></html>"}}
-
-    ' An exception thrown by a step taken on a dialog, thrown again once the dialog has closed
-    Private stepError As Exception
 
     Public Sub New()
         WriteSettings(SettingsFile, Settings)
@@ -74,52 +71,9 @@ Public Class BrowserTests
         CallMember(form, handler, form, New KeyEventArgs(keyData))
     End Sub
 
-    ' When the next form of that type shows, takes the step on it from a timer (the modal loop
-    ' showing it is then running). A failing step closes the form and its error is kept.
-    Private Sub OnOpen(Of T As Form)(ByVal stepToTake As Action(Of T))
-        Dim known As New List(Of T)(Application.OpenForms.OfType(Of T))
-        Dim giveUp As Date = Now.AddSeconds(10)
-        Dim watcher As New Timer With {.Interval = 50}
-        AddHandler watcher.Tick, Sub()
-                                     Dim opened As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso Not known.Contains(f))
-                                     If opened Is Nothing AndAlso Now < giveUp Then Exit Sub
-                                     watcher.Dispose()
-                                     If opened Is Nothing Then Exit Sub
-                                     Try
-                                         stepToTake(opened)
-                                     Catch ex As Exception
-                                         If stepError Is Nothing Then stepError = ex
-                                         opened.Close()
-                                     End Try
-                                 End Sub
-        watcher.Start()
-    End Sub
-
-    ' Runs the action, which opens dialogs; any left open after 20 seconds are closed. Fails with
-    ' any step's error.
-    Private Sub Drive(ByVal action As Action)
-        Dim giveUp As Date = Now.AddSeconds(20)
-        Dim watchdog As New Timer With {.Interval = 500}
-        AddHandler watchdog.Tick, Sub()
-                                      If Now < giveUp Then Exit Sub
-                                      If stepError Is Nothing Then stepError = New TimeoutException("A dialog was left open")
-                                      For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).Reverse.ToList
-                                          f.Close()
-                                      Next
-                                  End Sub
-        watchdog.Start()
-        Try
-            action()
-        Finally
-            watchdog.Dispose()
-        End Try
-        If stepError IsNot Nothing Then Throw New Exception("A dialog step failed", stepError)
-    End Sub
-
     ' Opens the Menu with the Menu key and takes the step on it
     Private Sub FromMenu(ByVal browser As Main, ByVal stepToTake As Action(Of TenFootBrowser.Menu))
-        OnOpen(stepToTake)
-        Drive(Sub() Press(browser, "Main_KeyDown", Keys.Shift Or Keys.F6))
+        WithDialog(Sub() Press(browser, "Main_KeyDown", Keys.Shift Or Keys.F6), stepToTake)
     End Sub
 
     ' A page of the site is followed to, as a link in the page would be
@@ -171,30 +125,27 @@ Public Class BrowserTests
         Dim typed As String = ""
         Try
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of NewAddress)(Sub(entry)
-                                                            ' 2 twice gives b, 1 a dot, then the second register's capitals: 2 three times gives C
-                                                            For Each key As Keys In {Keys.D2, Keys.D2, Keys.D1, Keys.PageDown, Keys.D2, Keys.D2, Keys.D2}
-                                                                Press(entry, "NewAddress_KeyDown", key)
-                                                            Next
-                                                            typed = entry.txtDataEntry.Text
-                                                            Press(entry, "NewAddress_KeyDown", Keys.Enter)
-                                                        End Sub)
-                                  menu.btnBlue1.PerformClick()
+                                  WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
+                                                                                                    ' 2 twice gives b, 1 a dot, then the second register's capitals: 2 three times gives C
+                                                                                                    For Each key As Keys In {Keys.D2, Keys.D2, Keys.D1, Keys.PageDown, Keys.D2, Keys.D2, Keys.D2}
+                                                                                                        Press(entry, "NewAddress_KeyDown", key)
+                                                                                                    Next
+                                                                                                    typed = entry.txtDataEntry.Text
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                                                                End Sub)
                               End Sub)
             Assert.Equal("b.C", typed)
             Assert.Equal("b.C", GetMember(browser, "lastAddress"))
 
             ' The remote's Menu button opens the menu too; with an empty box green first fills in the previous address
-            OnOpen(Of TenFootBrowser.Menu)(Sub(menu)
-                                               OnOpen(Of NewAddress)(Sub(entry)
-                                                                         Assert.Equal("Get previous address", entry.btnGreen.Text)
-                                                                         Press(entry, "NewAddress_KeyDown", Keys.Enter)
-                                                                         typed = entry.txtDataEntry.Text
-                                                                         entry.btnRed.PerformClick()
-                                                                     End Sub)
-                                               menu.btnBlue1.PerformClick()
-                                           End Sub)
-            Drive(Sub() CallMember(browser, "MceRemote_ButtonPressed", "Menu"))
+            WithDialog(Of TenFootBrowser.Menu)(Sub() CallMember(browser, "MceRemote_ButtonPressed", "Menu"), Sub(menu)
+                                                                                                                 WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
+                                                                                                                                                                                   Assert.Equal("Get previous address", entry.btnGreen.Text)
+                                                                                                                                                                                   Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                                                                                                                                                   typed = entry.txtDataEntry.Text
+                                                                                                                                                                                   entry.btnRed.PerformClick()
+                                                                                                                                                                               End Sub)
+                                                                                                             End Sub)
             Assert.Equal("b.C", typed)
         Finally
             browser.Close()
@@ -208,33 +159,29 @@ Public Class BrowserTests
         Dim listed As New List(Of String)
         Try
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of NewAddress)(Sub(entry)
-                                                            Press(entry, "NewAddress_KeyDown", Keys.D2)
-                                                            Press(entry, "NewAddress_KeyDown", Keys.D2)
-                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F4)
-                                                        End Sub)
-                                  menu.btnBlue1.PerformClick()
+                                  WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.D2)
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.D2)
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F4)
+                                                                                                End Sub)
                               End Sub)
             Assert.Equal({"b"}, PersonalNodes("fragments/item"))
             Assert.Equal("", GetMember(browser, "lastAddress"))
 
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of NewAddress)(Sub(entry)
-                                                            Press(entry, "NewAddress_KeyDown", Keys.D3)
-                                                            OnOpen(Of UseFragment)(Sub(fragments) fragments.btnGreen.PerformClick())
-                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5)
-                                                            typed = entry.txtDataEntry.Text
-                                                            ' Yellow asks, and a second press deletes
-                                                            OnOpen(Of UseFragment)(Sub(fragments)
-                                                                                       fragments.btnYellow.PerformClick()
-                                                                                       fragments.btnYellow.PerformClick()
-                                                                                       listed.AddRange(fragments.listFragments.Items.Cast(Of String))
-                                                                                       fragments.btnRed.PerformClick()
-                                                                                   End Sub)
-                                                            Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5)
-                                                            entry.btnRed.PerformClick()
-                                                        End Sub)
-                                  menu.btnBlue1.PerformClick()
+                                  WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.D3)
+                                                                                                    WithDialog(Of UseFragment)(Sub() Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5), Sub(fragments) fragments.btnGreen.PerformClick())
+                                                                                                    typed = entry.txtDataEntry.Text
+                                                                                                    ' Yellow asks, and a second press deletes
+                                                                                                    WithDialog(Of UseFragment)(Sub() Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5), Sub(fragments)
+                                                                                                                                                                                                    fragments.btnYellow.PerformClick()
+                                                                                                                                                                                                    fragments.btnYellow.PerformClick()
+                                                                                                                                                                                                    listed.AddRange(fragments.listFragments.Items.Cast(Of String))
+                                                                                                                                                                                                    fragments.btnRed.PerformClick()
+                                                                                                                                                                                                End Sub)
+                                                                                                    entry.btnRed.PerformClick()
+                                                                                                End Sub)
                               End Sub)
             Assert.Equal("db", typed)
             Assert.Equal({"No fragments available"}, listed)
@@ -256,11 +203,10 @@ Public Class BrowserTests
             Assert.InRange(Now.Subtract(Date.Parse(PersonalNodes("urlHistory/site/lastVisited")(0))).TotalSeconds, 0, 60)
 
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of NewAddress)(Sub(entry)
-                                                            entry.txtDataEntry.Text = site & "second"
-                                                            Press(entry, "NewAddress_KeyDown", Keys.Enter)
-                                                        End Sub)
-                                  menu.btnBlue1.PerformClick()
+                                  WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
+                                                                                                    entry.txtDataEntry.Text = site & "second"
+                                                                                                    Press(entry, "NewAddress_KeyDown", Keys.Enter)
+                                                                                                End Sub)
                               End Sub)
             Assert.Equal("Second page", GetMember(browser, "currentPageTitle"))
             FromMenu(browser, Sub(menu) menu.btnBlue2.PerformClick())
@@ -313,11 +259,10 @@ Public Class BrowserTests
         Dim browser As Main = OpenBrowser()
         Dim shown As String = ""
         Try
-            OnOpen(Of TenFootBrowser.Help)(Sub(help)
-                                shown = help.txtHelp.Text
-                                help.Close()
-                            End Sub)
-            Drive(Sub() Press(browser, "Main_KeyDown", Keys.F1))
+            WithDialog(Of TenFootBrowser.Help)(Sub() Press(browser, "Main_KeyDown", Keys.F1), Sub(help)
+                                                                                   shown = help.txtHelp.Text
+                                                                                   help.Close()
+                                                                               End Sub)
             Assert.Equal("How the browser works", shown)
         Finally
             browser.Close()
@@ -330,18 +275,16 @@ Public Class BrowserTests
         Dim shownThenHidden As New List(Of Boolean)
         Try
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of URLHistory)(Sub(history)
-                                                            OnOpen(Of TrimURLHistory)(Sub(trim)
-                                                                                          trim.btnYellow.PerformClick()
-                                                                                          trim.btnYellow.PerformClick()
-                                                                                          shownThenHidden.Add(trim.labStatus.Visible)
-                                                                                          shownThenHidden.Add(PumpUntil(Function() Not trim.labStatus.Visible, 3000))
-                                                                                          trim.btnRed.PerformClick()
-                                                                                      End Sub)
-                                                            history.btnBlue.PerformClick()
-                                                            history.Close()
-                                                        End Sub)
-                                  menu.btnRed3.PerformClick()
+                                  WithDialog(Of URLHistory)(Sub() menu.btnRed3.PerformClick(), Sub(history)
+                                                                                                   WithDialog(Of TrimURLHistory)(Sub() history.btnBlue.PerformClick(), Sub(trim)
+                                                                                                                                                                           trim.btnYellow.PerformClick()
+                                                                                                                                                                           trim.btnYellow.PerformClick()
+                                                                                                                                                                           shownThenHidden.Add(trim.labStatus.Visible)
+                                                                                                                                                                           shownThenHidden.Add(PumpUntil(Function() Not trim.labStatus.Visible, 3000))
+                                                                                                                                                                           trim.btnRed.PerformClick()
+                                                                                                                                                                       End Sub)
+                                                                                                   history.Close()
+                                                                                               End Sub)
                               End Sub)
             Assert.Equal({True, True}, shownThenHidden)
         Finally
@@ -361,8 +304,7 @@ Public Class BrowserTests
         Try
             For Each choice As String In {"btnRed", "btnGreen", "btnYellow"}
                 FromMenu(browser, Sub(menu)
-                                      OnOpen(Of URLHistory)(Sub(history) CType(GetMember(history, choice), Button).PerformClick())
-                                      menu.btnRed3.PerformClick()
+                                      WithDialog(Of URLHistory)(Sub() menu.btnRed3.PerformClick(), Sub(history) CType(GetMember(history, choice), Button).PerformClick())
                                   End Sub)
                 shown.Add(LinksShown())
             Next
@@ -386,8 +328,7 @@ Public Class BrowserTests
         Try
             For Each choice As String In {"btnRed", "btnGreen"}
                 FromMenu(browser, Sub(menu)
-                                      OnOpen(Of Favourites)(Sub(favourites) CType(GetMember(favourites, choice), Button).PerformClick())
-                                      menu.btnGreen3.PerformClick()
+                                      WithDialog(Of Favourites)(Sub() menu.btnGreen3.PerformClick(), Sub(favourites) CType(GetMember(favourites, choice), Button).PerformClick())
                                   End Sub)
                 shown.Add(LinksShown())
             Next
@@ -396,8 +337,7 @@ Public Class BrowserTests
 
             Visit(browser, "second")
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of Favourites)(Sub(favourites) favourites.btnYellow.PerformClick())
-                                  menu.btnGreen3.PerformClick()
+                                  WithDialog(Of Favourites)(Sub() menu.btnGreen3.PerformClick(), Sub(favourites) favourites.btnYellow.PerformClick())
                               End Sub)
             Assert.Equal("Page added to favourites", browser.labStatus.Text)
             Assert.Equal({"http://b.example.com/", "http://a.example.com/", site & "second"}, PersonalNodes("favourites/site/url"))
@@ -413,17 +353,14 @@ Public Class BrowserTests
         Dim fromHistory As String = ""
         Try
             Visit(browser, "form")
-            FromMenu(browser, Sub(menu)
-                                  OnOpen(Of DataEntry)(Sub(entry)
-                                                           ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
-                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
-                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
-                                                           CallMember(entry, "MceRemote_ButtonPressed", "YellowButton")
-                                                           Press(entry, "DatEntry_KeyDown", Keys.D2)
-                                                           Press(entry, "DatEntry_KeyDown", Keys.Enter)
-                                                       End Sub)
-                                  menu.btnYellow1.PerformClick()
-                              End Sub)
+            WithDialog(Of DataEntry)(Sub() FromMenu(browser, Sub(menu) menu.btnYellow1.PerformClick()), Sub(entry)
+                                                                                                            ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
+                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                                                                            CallMember(entry, "MceRemote_ButtonPressed", "YellowButton")
+                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.Enter)
+                                                                                                        End Sub)
             ' The page's field that has the focus takes the text
             Assert.Equal("b" & vbCrLf & "a", browser.browserMain.Document.ActiveElement.GetAttribute("value"))
             Assert.Equal({site & "form"}, PersonalNodes("dataHistory/data/url"))
@@ -432,15 +369,11 @@ Public Class BrowserTests
             ' Taken from the history into the field of the page gone to again, it comes back with its
             ' line break; cancelling keeps nothing
             Visit(browser, "form")
-            FromMenu(browser, Sub(menu)
-                                  OnOpen(Of DataEntry)(Sub(entry)
-                                                           OnOpen(Of UseDataHistory)(Sub(history) history.btnGreen.PerformClick())
-                                                           entry.btnBlue.PerformClick()
-                                                           fromHistory = entry.txtDataEntry.Text
-                                                           entry.btnRed.PerformClick()
-                                                       End Sub)
-                                  menu.btnYellow1.PerformClick()
-                              End Sub)
+            WithDialog(Of DataEntry)(Sub() FromMenu(browser, Sub(menu) menu.btnYellow1.PerformClick()), Sub(entry)
+                                                                                                            WithDialog(Of UseDataHistory)(Sub() entry.btnBlue.PerformClick(), Sub(history) history.btnGreen.PerformClick())
+                                                                                                            fromHistory = entry.txtDataEntry.Text
+                                                                                                            entry.btnRed.PerformClick()
+                                                                                                        End Sub)
             Assert.Equal("b" & vbCrLf & "a", fromHistory)
             Assert.Equal({"b -c/r- a"}, PersonalNodes("dataHistory/data/text"))
         Finally
@@ -461,13 +394,12 @@ Public Class BrowserTests
             Assert.Equal(site & "popup", BrowserGlobals.lastDeniedPopup)
 
             FromMenu(browser, Sub(menu)
-                                  OnOpen(Of ManagePopups)(Sub(popups)
-                                                              ' Following the default, then denied, then allowed
-                                                              popups.btnYellow.PerformClick()
-                                                              popups.btnYellow.PerformClick()
-                                                              popups.btnBlue.PerformClick()
-                                                          End Sub)
-                                  menu.btnYellow3.PerformClick()
+                                  WithDialog(Of ManagePopups)(Sub() menu.btnYellow3.PerformClick(), Sub(popups)
+                                                                                                        ' Following the default, then denied, then allowed
+                                                                                                        popups.btnYellow.PerformClick()
+                                                                                                        popups.btnYellow.PerformClick()
+                                                                                                        popups.btnBlue.PerformClick()
+                                                                                                    End Sub)
                               End Sub)
             Assert.Equal(site & "popup", GetMember(browser, "currentPage"))
             Assert.Equal({"127.0.0.1"}, PersonalNodes("allowPopupSites/item"))
@@ -490,20 +422,14 @@ Public Class BrowserTests
         target.BringToFront()
         Try
             Cursor.Position = New Point(300, 300)
-            FromMenu(browser, Sub(menu)
-                                  OnOpen(Of RemoteMouse)(Sub(mouse)
-                                                             For Each key As Keys In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
-                                                                 Press(mouse, "CursorArrows_KeyDown", key)
-                                                             Next
-                                                         End Sub)
-                                  menu.btnGreen1.PerformClick()
-                              End Sub)
+            WithDialog(Of RemoteMouse)(Sub() FromMenu(browser, Sub(menu) menu.btnGreen1.PerformClick()), Sub(mouse)
+                                                                                                             For Each key As Keys In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
+                                                                                                                 Press(mouse, "CursorArrows_KeyDown", key)
+                                                                                                             Next
+                                                                                                         End Sub)
             Assert.True(PumpUntil(Function() clicks.Count = 1))
             ' The remote's ZoomIn right-clicks
-            FromMenu(browser, Sub(menu)
-                                  OnOpen(Of RemoteMouse)(Sub(mouse) CallMember(mouse, "MceRemote_ButtonPressed", "ZoomIn"))
-                                  menu.btnGreen1.PerformClick()
-                              End Sub)
+            WithDialog(Of RemoteMouse)(Sub() FromMenu(browser, Sub(menu) menu.btnGreen1.PerformClick()), Sub(mouse) CallMember(mouse, "MceRemote_ButtonPressed", "ZoomIn"))
             Assert.True(PumpUntil(Function() clicks.Count = 2))
             Assert.Equal({"Left {X=310,Y=305}", "Right {X=310,Y=305}"}, clicks)
         Finally
@@ -517,10 +443,7 @@ Public Class BrowserTests
         Dim centre As Point
         Try
             Cursor.Position = New Point(400, 300)
-            FromMenu(browser, Sub(menu)
-                                  OnOpen(Of CursorArrows)(Sub(arrows) centre = New Point(arrows.Left + arrows.Width \ 2, arrows.Top + arrows.Height \ 2))
-                                  menu.btnGreen4.PerformClick()
-                              End Sub)
+            WithDialog(Of CursorArrows)(Sub() FromMenu(browser, Sub(menu) menu.btnGreen4.PerformClick()), Sub(arrows) centre = New Point(arrows.Left + arrows.Width \ 2, arrows.Top + arrows.Height \ 2))
             Assert.Equal(New Point(400, 300), centre)
             Assert.Empty(Application.OpenForms.OfType(Of CursorArrows))
         Finally
