@@ -121,6 +121,14 @@ Public Class TFBTTests
     End Sub
 
     <Fact>
+    Public Sub APathWithASpaceIsSubmitted()
+        Dim spaced As String = Path.Combine(folder, "my partial.torrent")
+        File.Copy(torrent, spaced)
+        Submit(spaced)
+        Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(submitted), "my partial.torrent")))
+    End Sub
+
+    <Fact>
     Public Sub ARunningClientIsBroughtForwardNotStartedAgain()
         Dim client As New Form With {.Text = clientTitle}
         client.Show()
