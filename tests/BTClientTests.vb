@@ -290,6 +290,22 @@ Public Class BTClientTests
         Assert.True(PumpUntil(Function() StateOf(1) = TorrentState.Downloading))
     End Sub
 
+    ' A real Enter, through the X server, on a focused Yes/No label of Tuning
+    <Fact>
+    Public Sub EnterOnAYesNoLabelSwitchesItOnce()
+        StartClient("")
+        Dim shown As String = Nothing
+        WithDialog(Of Tuning)(Sub() form.btnGreen.PerformClick(),
+                              Sub(t)
+                                  t.llUPnP.Focus()
+                                  Process.Start("xdotool", "search --name ""^BitTorrent Client - Tuning$"" windowfocus --sync key Return").WaitForExit()
+                                  Pump(500)
+                                  shown = t.llUPnP.Text
+                                  t.btnRed.PerformClick()
+                              End Sub)
+        Assert.Equal("Yes", shown)
+    End Sub
+
     <Fact>
     Public Sub DeletingAsksForConfirmationThenRemovesTheTorrentAndItsData()
         MakeTorrent("gone.txt", True)

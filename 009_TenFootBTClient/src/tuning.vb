@@ -364,7 +364,8 @@ Public Class Tuning
         ElseIf e.KeyCode = Keys.Enter Then
             ' PerformClick only clicks a button that can be selected. Enter therefore toggles only
             ' while btnGreen is visible, which happens while a link label has focus.
-            btnGreen.PerformClick()
+            ' A focused link label has already raised LinkClicked for this Enter under Mono, which toggled it.
+            If Not TypeOf sender Is LinkLabel Then btnGreen.PerformClick()
             ' Prevent further processing, which sometimes causes the Numeric Up/Down control to ring the 
             ' system bell on completion of the processing of this keypress, if the maximum value is reached. 
             e.SuppressKeyPress = True
