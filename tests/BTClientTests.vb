@@ -332,8 +332,8 @@ Public Class BTClientTests
     <Fact>
     Public Sub NonewAndStopFilesHoldBackNewTorrentsAndStopAll()
         MakeTorrent("kept.bin", False)
-        ' No display ticks: each scan is the only timer here
-        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><displayUpdateInterval>60</displayUpdateInterval>")
+        ' No display ticks but the one made below: each scan is the only timer here. Logging is on, each torrent to its log
+        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><displayUpdateInterval>60</displayUpdateInterval><logTorrentProgress>Yes</logTorrentProgress><logProgressInterval>1</logProgressInterval>")
         Assert.True(PumpUntil(Function() numberOfTorrents = 1))
 
         WriteTorrentFile("nonew.torrent", {})
@@ -350,6 +350,8 @@ Public Class BTClientTests
         Assert.Equal({TorrentState.Stopped, TorrentState.Stopped}, {StateOf(0), StateOf(1)})
         File.Delete(Path.Combine(folder, "Torrents", "stop.torrent"))
         Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading AndAlso StateOf(1) = TorrentState.Downloading))
+        CallMember(form, "UpdateScreenTimer_Tick", form, EventArgs.Empty)
+        Assert.Equal(2, File.ReadAllLines(Path.Combine(folder, "new.bin.log")).Length)
     End Sub
 
     <Fact>

@@ -1003,6 +1003,9 @@ Public Class Main
                         SaveTorrentDataToSettings(i)
                         ' Shut down any torrents that are started
                         If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop()
+                        ' The rescan opens each log again, so it is closed here
+                        If myTorrents(i).logStream IsNot Nothing Then myTorrents(i).logStreamWriter.Close()
+                        myTorrents(i).logStream = Nothing
                     Next
                     tfbSettings.SaveUserSettings()
                     ' Emptying the count hides every entry from the other loops. Everything was
