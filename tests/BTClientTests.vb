@@ -290,6 +290,22 @@ Public Class BTClientTests
         Assert.True(PumpUntil(Function() StateOf(1) = TorrentState.Downloading))
     End Sub
 
+    <Fact>
+    Public Sub AnInvalidTorrentWaitingItsTurnIsMarkedInvalid()
+        MakeTorrent("first.bin", False)
+        made += 1
+        WriteTorrentFile("broken.torrent", Encoding.ASCII.GetBytes("this is no torrent"))
+        StartClient("<maximumConcurrentDownloads>1</maximumConcurrentDownloads>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading))
+        Assert.Equal("Waiting", myTorrents(1).status)
+
+        ChooseStatusAction("Stop")
+        Assert.True(PumpUntil(Function() myTorrents(1).status = "Invalid"))
+        Assert.NotEqual("", myTorrents(1).problemFound)
+        ' The client runs on: the ticks after raise nothing
+        Pump(1500)
+    End Sub
+
     ' A real Enter, through the X server, on a focused Yes/No label of Tuning
     <Fact>
     Public Sub EnterOnAYesNoLabelSwitchesItOnce()

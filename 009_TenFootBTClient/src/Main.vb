@@ -1462,7 +1462,12 @@ Public Class Main
                 ' Waiting torrents start in list order, which is the order their files were added,
                 ' oldest creation time first within one scan.
                 If myTorrents(i).status = "Waiting" Then
-                    StartTorrent(i)
+                    Try
+                        StartTorrent(i)
+                    Catch ex As Exception
+                        myTorrents(i).problemFound = ex.Message
+                        myTorrents(i).status = "Invalid"
+                    End Try
                     changedStatus = True
                     myTorrents(i).forceSettingsSave = True
                     downloadSlotsAvailable -= 1
