@@ -152,13 +152,18 @@ Public Class BTClientTests
     End Function
 
     <Fact>
-    Public Sub ATorrentWithItsDataSeedsAndIsCopiedToItsCompletedFolder()
+    Public Sub ATorrentWhoseDataArrivesSeedsAndIsCopiedToItsCompletedFolder()
         Dim videos As String = Path.Combine(folder, "Videos")
         Dim album As List(Of Byte()) = MakeTorrent("album", True, "a.txt", "b.txt")
-        Dim film As List(Of Byte()) = MakeTorrent("film.mkv", True)
-        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads>" &
+        Dim film As List(Of Byte()) = MakeTorrent("film.mkv", False)
+        File.Delete(Path.Combine(folder, "Downloads", "album", "b.txt"))
+        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><resuscitateAfterLowDLRate>2</resuscitateAfterLowDLRate>" &
                     "<completedDownLoadLocations><item key=""mkv"">" & videos & "</item></completedDownLoadLocations>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading AndAlso StateOf(1) = TorrentState.Downloading))
 
+        ' The rest of the data arrives; the client's own resuscitation of a slow download hashes it again
+        File.WriteAllBytes(Path.Combine(folder, "Downloads", "album", "b.txt"), album(1))
+        File.WriteAllBytes(Path.Combine(folder, "Downloads", "film.mkv"), film(0))
         Assert.True(PumpUntil(Function() File.Exists(Path.Combine(videos, "film.mkv")) AndAlso
                                   File.Exists(Path.Combine(folder, "Completed Downloads", "album", "b.txt")), 10000))
         Assert.Equal(film(0), File.ReadAllBytes(Path.Combine(videos, "film.mkv")))

@@ -1321,9 +1321,9 @@ Public Class Main
                     ' finishTime is set only the first time, so a later restart keeps the original
                     ' finish time and elapsedToFinishDownloading (elapsedtime / 1000, in seconds).
                     ' Paused ticks never overwrite lastTorrentStatus, so a pause in the middle
-                    ' does not hide this change. A torrent whose data was already complete goes
-                    ' from Hashing straight to Seeding; with no finishTime yet it is copied too.
-                    If currentState = TorrentState.Seeding And (myTorrents(whichTorrent).lastTorrentStatus = "Downloading" OrElse myTorrents(whichTorrent).finishTime = Nothing) Then
+                    ' does not hide this change. A torrent that goes from Hashing straight to
+                    ' Seeding does not pass this test and gets no copy.
+                    If currentState = TorrentState.Seeding And myTorrents(whichTorrent).lastTorrentStatus = "Downloading" Then
                         Add2TorrentLog(TorrentNumber, "Torrent started seeding")
                         ' Set the elapsed to finish download emtime
                         If myTorrents(whichTorrent).finishTime = Nothing Then

@@ -133,7 +133,9 @@ Namespace MonoTorrent.Client
     End Class
 
     ' One torrent's transfer. Start hashes the data in the save folder on a background thread
-    ' (Hashing), then the state is Seeding when every piece matches, otherwise Downloading.
+    ' (Hashing), then the state is Seeding when every piece matches, otherwise Downloading. Started
+    ' again, a manager hashed before goes on at once as Downloading or Seeding by its progress, as the
+    ' library does, while the data is hashed again: data put there meanwhile stands for what peers sent.
     Public Class TorrentManager
         Private ReadOnly mLock As New Object
         Private mState As TorrentState = TorrentState.Stopped
@@ -191,9 +193,9 @@ Namespace MonoTorrent.Client
                 mStopRequested = False
                 mStopped = New ManualResetEvent(False)
                 mResume.Set()
+                mState = If(previous Is Nothing, TorrentState.Hashing, If(mGoodPieces = Torrent.Pieces.Count, TorrentState.Seeding, TorrentState.Downloading))
                 mGoodPieces = 0
                 mHashing = True
-                mState = TorrentState.Hashing
                 mHashThread = New Thread(AddressOf HashCheck)
                 mHashThread.IsBackground = True
                 mHashThread.Start()
