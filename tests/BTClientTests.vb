@@ -152,13 +152,18 @@ Public Class BTClientTests
     End Function
 
     <Fact>
-    Public Sub ATorrentWithItsDataSeedsAndIsCopiedToItsCompletedFolder()
+    Public Sub ATorrentWhoseDataArrivesSeedsAndIsCopiedToItsCompletedFolder()
         Dim videos As String = Path.Combine(folder, "Videos")
         Dim album As List(Of Byte()) = MakeTorrent("album", True, "a.txt", "b.txt")
-        Dim film As List(Of Byte()) = MakeTorrent("film.mkv", True)
-        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads>" &
+        Dim film As List(Of Byte()) = MakeTorrent("film.mkv", False)
+        File.Delete(Path.Combine(folder, "Downloads", "album", "b.txt"))
+        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><resuscitateAfterLowDLRate>2</resuscitateAfterLowDLRate>" &
                     "<completedDownLoadLocations><item key=""mkv"">" & videos & "</item></completedDownLoadLocations>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading AndAlso StateOf(1) = TorrentState.Downloading))
 
+        ' The rest of the data arrives; the client's own resuscitation of a slow download hashes it again
+        File.WriteAllBytes(Path.Combine(folder, "Downloads", "album", "b.txt"), album(1))
+        File.WriteAllBytes(Path.Combine(folder, "Downloads", "film.mkv"), film(0))
         Assert.True(PumpUntil(Function() File.Exists(Path.Combine(videos, "film.mkv")) AndAlso
                                   File.Exists(Path.Combine(folder, "Completed Downloads", "album", "b.txt")), 10000))
         Assert.Equal(film(0), File.ReadAllBytes(Path.Combine(videos, "film.mkv")))
@@ -291,6 +296,38 @@ Public Class BTClientTests
     End Sub
 
     <Fact>
+    Public Sub AnInvalidTorrentWaitingItsTurnIsMarkedInvalid()
+        MakeTorrent("first.bin", False)
+        made += 1
+        WriteTorrentFile("broken.torrent", Encoding.ASCII.GetBytes("this is no torrent"))
+        StartClient("<maximumConcurrentDownloads>1</maximumConcurrentDownloads>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading))
+        Assert.Equal("Waiting", myTorrents(1).status)
+
+        ChooseStatusAction("Stop")
+        Assert.True(PumpUntil(Function() myTorrents(1).status = "Invalid"))
+        Assert.NotEqual("", myTorrents(1).problemFound)
+        ' The client runs on: the ticks after raise nothing
+        Pump(1500)
+    End Sub
+
+    ' A real Enter, through the X server, on a focused Yes/No label of Tuning
+    <Fact>
+    Public Sub EnterOnAYesNoLabelSwitchesItOnce()
+        StartClient("")
+        Dim shown As String = Nothing
+        WithDialog(Of Tuning)(Sub() form.btnGreen.PerformClick(),
+                              Sub(t)
+                                  t.llUPnP.Focus()
+                                  Process.Start("xdotool", "search --name ""^BitTorrent Client - Tuning$"" windowfocus --sync key Return").WaitForExit()
+                                  Pump(500)
+                                  shown = t.llUPnP.Text
+                                  t.btnRed.PerformClick()
+                              End Sub)
+        Assert.Equal("Yes", shown)
+    End Sub
+
+    <Fact>
     Public Sub DeletingAsksForConfirmationThenRemovesTheTorrentAndItsData()
         MakeTorrent("gone.txt", True)
         StartClient("")
@@ -316,8 +353,8 @@ Public Class BTClientTests
     <Fact>
     Public Sub NonewAndStopFilesHoldBackNewTorrentsAndStopAll()
         MakeTorrent("kept.bin", False)
-        ' No display ticks: each scan is the only timer here
-        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><displayUpdateInterval>60</displayUpdateInterval>")
+        ' No display ticks but the one made below: each scan is the only timer here. Logging is on, each torrent to its log
+        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><displayUpdateInterval>60</displayUpdateInterval><logTorrentProgress>Yes</logTorrentProgress><logProgressInterval>1</logProgressInterval>")
         Assert.True(PumpUntil(Function() numberOfTorrents = 1))
 
         WriteTorrentFile("nonew.torrent", {})
@@ -334,6 +371,8 @@ Public Class BTClientTests
         Assert.Equal({TorrentState.Stopped, TorrentState.Stopped}, {StateOf(0), StateOf(1)})
         File.Delete(Path.Combine(folder, "Torrents", "stop.torrent"))
         Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading AndAlso StateOf(1) = TorrentState.Downloading))
+        CallMember(form, "UpdateScreenTimer_Tick", form, EventArgs.Empty)
+        Assert.Equal(2, File.ReadAllLines(Path.Combine(folder, "new.bin.log")).Length)
     End Sub
 
     <Fact>

@@ -1003,6 +1003,9 @@ Public Class Main
                         SaveTorrentDataToSettings(i)
                         ' Shut down any torrents that are started
                         If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop()
+                        ' The rescan opens each log again, so it is closed here
+                        If myTorrents(i).logStream IsNot Nothing Then myTorrents(i).logStreamWriter.Close()
+                        myTorrents(i).logStream = Nothing
                     Next
                     tfbSettings.SaveUserSettings()
                     ' Emptying the count hides every entry from the other loops. Everything was
@@ -1318,9 +1321,9 @@ Public Class Main
                     ' finishTime is set only the first time, so a later restart keeps the original
                     ' finish time and elapsedToFinishDownloading (elapsedtime / 1000, in seconds).
                     ' Paused ticks never overwrite lastTorrentStatus, so a pause in the middle
-                    ' does not hide this change. A torrent whose data was already complete goes
-                    ' from Hashing straight to Seeding; with no finishTime yet it is copied too.
-                    If currentState = TorrentState.Seeding And (myTorrents(whichTorrent).lastTorrentStatus = "Downloading" OrElse myTorrents(whichTorrent).finishTime = Nothing) Then
+                    ' does not hide this change. A torrent that goes from Hashing straight to
+                    ' Seeding does not pass this test and gets no copy.
+                    If currentState = TorrentState.Seeding And myTorrents(whichTorrent).lastTorrentStatus = "Downloading" Then
                         Add2TorrentLog(TorrentNumber, "Torrent started seeding")
                         ' Set the elapsed to finish download emtime
                         If myTorrents(whichTorrent).finishTime = Nothing Then
@@ -1459,7 +1462,12 @@ Public Class Main
                 ' Waiting torrents start in list order, which is the order their files were added,
                 ' oldest creation time first within one scan.
                 If myTorrents(i).status = "Waiting" Then
-                    StartTorrent(i)
+                    Try
+                        StartTorrent(i)
+                    Catch ex As Exception
+                        myTorrents(i).problemFound = ex.Message
+                        myTorrents(i).status = "Invalid"
+                    End Try
                     changedStatus = True
                     myTorrents(i).forceSettingsSave = True
                     downloadSlotsAvailable -= 1
