@@ -156,6 +156,9 @@ Public Class ProgramManagerTests
             DoCommand(manager, "Program manager test window", 1)
             Assert.Equal("It appears that window is no longer available", manager.labStatus.Text)
             Assert.DoesNotContain("Program manager test window", manager.listWindows.Items.Cast(Of String))
+            ListThenClose(manager, "Program manager test window")
+            DoCommand(manager, "Program manager test window", 0)
+            Assert.Equal("It appears that window is no longer available", manager.labStatus.Text)
         Finally
             CloseProgramManager(manager)
         End Try

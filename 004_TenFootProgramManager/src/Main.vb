@@ -407,7 +407,13 @@ Public Class Main
                 Catch ex As Exception
 
                 End Try
-                AppActivate(windows(listWindows.SelectedIndex).WindowTitle)
+                Try
+                    AppActivate(windows(listWindows.SelectedIndex).WindowTitle)
+                Catch ex As ArgumentException
+                    ' No window has that title any more
+                    ShowStatus(RegionaliseText("main8", "It appears that window is no longer available"), False)
+                    BuildWindowsList()
+                End Try
 
             Case 1
                 ' This window needs minimising
@@ -517,7 +523,10 @@ Public Class Main
 
         Dim newFont As System.Drawing.Font
         newFont = New Drawing.Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * widthScale), initialStatusLabelFont.Style)
+        Dim oldFont As System.Drawing.Font = labStatus.Font
         labStatus.Font = newFont
+        ' The replaced font is freed, but for the designer's one that each message scales from
+        If oldFont IsNot initialStatusLabelFont Then oldFont.Dispose()
 
         ' If label longer than form width, set a margin top & left and make as wide as possible
         If labStatus.Width > Me.Width - (2 * statusMargin) Then
