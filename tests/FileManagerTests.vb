@@ -21,6 +21,7 @@ Public Class FileManagerTests
                       "<extensions><extension><ext>txt</ext><description>Nothing</description><action>true</action></extension>" &
                       "<extension><ext>TXT</ext><description>Compress</description><action>gzip -k</action></extension>" &
                       "<extension><ext>log</ext><description>Other</description><action>true</action></extension></extensions>" &
+                      "<keysRename><registerCount>1</registerCount><key1Reg1>-</key1Reg1><key2Reg1>ab</key2Reg1></keysRename>" &
                       "<mainHelp>How to</mainHelp></settings>")
         DeleteSettings("Personal.TenFootFileManagerSettings.xml")
         form = New Main
@@ -152,6 +153,15 @@ Public Class FileManagerTests
         AnswerName(Sub() form.btnBlue.PerformClick(), "  ")
         Assert.Equal("No folder created", form.labStatus.Text)
         Assert.Equal(before, Directory.GetFileSystemEntries(folder))
+
+        ' A name typed on the number keys: 2 opens a cycle, the one-character key 1 types at each press
+        WithDialog(Of Rename)(Sub() form.btnBlue.PerformClick(), Sub(r)
+                                                                     For Each key As Keys In {Keys.D2, Keys.D1, Keys.D1}
+                                                                         CallMember(r, "NewAddress_KeyDown", r, New KeyEventArgs(key))
+                                                                     Next
+                                                                     r.btnGreen.PerformClick()
+                                                                 End Sub)
+        Assert.True(Directory.Exists(Path.Combine(folder, "a--")))
     End Sub
 
     <Fact>

@@ -410,12 +410,14 @@ Public Class Rename
         lastKeyEntered = inputChar
 
         ' Only keys with more than one character open a cycle. A single-character key just
-        ' inserts, so its next press inserts again.
+        ' inserts and ends any open cycle, so its next press inserts again.
         If CType(Me.Controls("lab" & inputChar & "T"), Label).Text.Replace("&&", "&").Length > 1 Then
             txtDataEntry.BackColor = Color.LemonChiffon
             HighlightKey(CInt(inputChar))
             cycleKeys = True
             timerCycle.Enabled = True
+        Else
+            ResetKeyCycle()
         End If
     End Sub
 

@@ -42,7 +42,7 @@ Public Class SelectAction
             resize = New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480, System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480)
             Me.Scale(resize)
             ' The font scale comes from the form's size after Scale, not from resize.
-            scaleFactor = Me.Height() / 460
+            scaleFactor = Me.Height() / 480
         Else
             resize = New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640, System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640)
             Me.Scale(resize)
