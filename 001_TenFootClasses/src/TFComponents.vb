@@ -85,7 +85,7 @@ Public Class TFComponents
             Public hid As RAWHID
         End Structure
 
-        <DllImport("user32.dll", EntryPoint:="RegisterRawInputDevices")> _
+        <DllImport("user32.dll", EntryPoint:="RegisterRawInputDevices", SetLastError:=True)> _
         Private Shared Function RegisterRawInputDevices(ByVal RIDs() As RAWINPUTDEVICE, ByVal uiNumDevices As Int32, ByVal cbSize As Int32) As Boolean
         End Function
 
@@ -217,7 +217,7 @@ Public Class TFComponents
                             ' which is exactly what the managed RAWINPUT covers. Only dwSizeHid
                             ' bytes are copied, so when dwCount is above 1 only the first report
                             ' is read.
-                            Dim iOffset As Integer = pData.ToInt32() + Marshal.SizeOf(GetType(RAWINPUT))
+                            Dim iOffset As Long = pData.ToInt64() + Marshal.SizeOf(GetType(RAWINPUT))
 
                             pRawData = New IntPtr(iOffset)
                             Marshal.Copy(pRawData, rawBuffer, 0, inputData.hid.dwSizeHid)
