@@ -209,8 +209,8 @@ Public Class LauncherTests
 
     ' The confirmed close ends the program, so it runs as a program of its own, its keys pressed on the display
     <Fact>
-    Public Sub EnterConfirmsTheCloseAndTheLauncherEnds()
-        WriteSettings("TenFootLauncherSettings.xml", "<settings />")
+    Public Sub EnterAsksAndTheRemotesGreenConfirmsTheCloseAndTheLauncherEnds()
+        WriteSettings("TenFootLauncherSettings.xml", "<settings><actionToTake><item key=""G"">GreenButton</item></actionToTake></settings>")
         Dim launcher As Process = Process.Start(New ProcessStartInfo(Path.Combine(ProgramFolder, "TenFootLauncher.exe")) With {.UseShellExecute = False})
         Try
             ' It minimises itself when first activated, so it is activated until it stays shown, as a user would
@@ -222,7 +222,8 @@ Public Class LauncherTests
                                   End Function, 10000))
             Xdotool("key --delay 300 End Return")
             Assert.False(launcher.WaitForExit(1000))
-            Xdotool("key Return")
+            ' The G key stands for the remote's green button
+            Xdotool("key g")
             Assert.True(launcher.WaitForExit(10000))
         Finally
             If Not launcher.HasExited Then launcher.Kill()

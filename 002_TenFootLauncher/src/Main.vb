@@ -282,9 +282,9 @@ Public Class Main
     Private Sub MceRemote_ButtonPressed(ByVal keyPressed As String) Handles MceRemote.ButtonPressed
 
         LogAction("Processed remote key: " & keyPressed)
-        'Any key press cancels a pending close prompt
+        'Any key press but Green, which confirms it, cancels a pending close prompt
 
-        If closingLauncher Then
+        If closingLauncher AndAlso keyPressed <> "GreenButton" Then
             ShowStatus("", False)
             closingLauncher = False
         End If

@@ -42,7 +42,7 @@ Module Module1
         Dim myStream As New IO.FileStream(System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\" & tfbSettings.GetStringSetting("launcherLogFileName"), IO.FileMode.Append)
         ' ASCII encoding writes any non-ASCII character in the log text as a question mark.
         Dim messageWriter As IO.StreamWriter = New IO.StreamWriter(myStream, System.Text.Encoding.ASCII)
-        messageWriter.WriteLine("{0}: {1}", dtmNow.ToString("d MMMM yyyy hh:mm"), LogText)
+        messageWriter.WriteLine("{0}: {1}", dtmNow.ToString("d MMMM yyyy HH:mm"), LogText)
         messageWriter.Close()
       Catch ex As Exception
         ' Any failure is shown to the user and then swallowed, so the caller carries on.
