@@ -48,13 +48,17 @@ Public Class PortTestTests
     End Sub
 
     <Fact>
-    Public Sub ABadPortNumberIsRefusedWithItsMessage()
+    Public Sub ABadPortNumberOrIntervalIsRefusedWithItsMessage()
         Dim form As PortTest.Main = OpenPortTest()
         Try
             form.txtPort.Text = "abc"
             Assert.Equal({"Port number must be numeric"}, AnswerDialogs(Sub() form.btnStart.PerformClick()))
             form.txtPort.Text = "0"
             Assert.Equal({"Port number must be greater than zero"}, AnswerDialogs(Sub() form.btnStart.PerformClick()))
+            form.txtPort.Text = "80"
+            form.txtInterval.Text = "abc"
+            Assert.Equal({"Interval must be numeric"}, AnswerDialogs(Sub() form.btnStart.PerformClick()))
+            Assert.True(form.btnStart.Enabled)
         Finally
             form.Close()
         End Try

@@ -21,6 +21,11 @@ Public Class Main
             Me.txtPort.Focus()
             Exit Sub
         End If
+        If Me.txtInterval.Text <> "" AndAlso Not IsNumeric(Me.txtInterval.Text) Then
+            MessageBox.Show("Interval must be numeric", "Interval error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.txtInterval.Focus()
+            Exit Sub
+        End If
 
         Me.addressToTest = Me.txtAddress.Text
         Me.portToTest = CInt(Me.txtPort.Text)
@@ -57,10 +62,12 @@ Public Class Main
         Try
             sock.Connect(Me.addressToTest, Me.portToTest)
         Catch ex As Exception
+            sock.Close()
             Return "Failed: " & ex.Message.ToString
         End Try
         ' Reached only when Connect succeeded.
         sock.Disconnect(False)
+        sock.Close()
         Return "Succeeded"
     End Function
 
