@@ -157,6 +157,7 @@ Public Class BrowserTests
         Dim browser As Main = OpenBrowser()
         Dim typed As String = ""
         Dim listed As New List(Of String)
+        Dim afterNone As String = ""
         Try
             FromMenu(browser, Sub(menu)
                                   WithDialog(Of NewAddress)(Sub() menu.btnBlue1.PerformClick(), Sub(entry)
@@ -180,10 +181,14 @@ Public Class BrowserTests
                                                                                                                                                                                                     listed.AddRange(fragments.listFragments.Items.Cast(Of String))
                                                                                                                                                                                                     fragments.btnRed.PerformClick()
                                                                                                                                                                                                 End Sub)
+                                                                                                    ' With none left, green chooses nothing
+                                                                                                    WithDialog(Of UseFragment)(Sub() Press(entry, "NewAddress_KeyDown", Keys.Shift Or Keys.F5), Sub(fragments) fragments.btnGreen.PerformClick())
+                                                                                                    afterNone = entry.txtDataEntry.Text
                                                                                                     entry.btnRed.PerformClick()
                                                                                                 End Sub)
                               End Sub)
             Assert.Equal("db", typed)
+            Assert.Equal("db", afterNone)
             Assert.Equal({"No fragments available"}, listed)
             Assert.Empty(PersonalNodes("fragments/item"))
             Assert.Equal("", GetMember(browser, "lastAddress"))
@@ -270,13 +275,24 @@ Public Class BrowserTests
     End Sub
 
     <Fact>
-    Public Sub TrimmingHistoryShowsItsMessageOnlyForAWhile()
+    Public Sub TrimmingHistoryDeletesWhatItsMessageAsksAndShowsItOnlyForAWhile()
+        WriteSettings(PersonalFile, "<TenFootBrowser><urlHistory>" & _
+                      "<site><url>http://old.example.com/</url><title>Old</title><lastVisited>2020-01-01T10:00:00</lastVisited></site>" & _
+                      "<site><url>http://new.example.com/</url><title>New</title><lastVisited>" & Now.ToString("s") & "</lastVisited></site>" & _
+                      "</urlHistory></TenFootBrowser>")
         Dim browser As Main = OpenBrowser()
         Dim shownThenHidden As New List(Of Boolean)
+        Dim kept As String() = {}
         Try
             FromMenu(browser, Sub(menu)
                                   WithDialog(Of URLHistory)(Sub() menu.btnRed3.PerformClick(), Sub(history)
                                                                                                    WithDialog(Of TrimURLHistory)(Sub() history.btnBlue.PerformClick(), Sub(trim)
+                                                                                                                                                                           ' Yellow asks to delete all, then green to delete before the date: Enter deletes the old visit, Enter again only asks again
+                                                                                                                                                                           trim.btnYellow.PerformClick()
+                                                                                                                                                                           trim.btnGreen.PerformClick()
+                                                                                                                                                                           Press(trim, "Picker_KeyDown", Keys.Enter)
+                                                                                                                                                                           Press(trim, "Picker_KeyDown", Keys.Enter)
+                                                                                                                                                                           kept = PersonalNodes("urlHistory/site/url")
                                                                                                                                                                            trim.btnYellow.PerformClick()
                                                                                                                                                                            trim.btnYellow.PerformClick()
                                                                                                                                                                            shownThenHidden.Add(trim.labStatus.Visible)
@@ -286,6 +302,7 @@ Public Class BrowserTests
                                                                                                    history.Close()
                                                                                                End Sub)
                               End Sub)
+            Assert.Equal({"http://new.example.com/"}, kept)
             Assert.Equal({True, True}, shownThenHidden)
         Finally
             browser.Close()
@@ -385,7 +402,20 @@ Public Class BrowserTests
     Public Sub PopupsFollowTheDefaultUnlessTheSiteIsListedAndADeniedOneCanBeOpened()
         Dim browser As Main = OpenBrowser()
         Dim popup As New ComponentModel.CancelEventArgs
+        Dim siteButtonShown As New List(Of Boolean)
         Try
+            ' With no page there is no site to set; once a page is set, its site's button is offered
+            FromMenu(browser, Sub(menu)
+                                  WithDialog(Of ManagePopups)(Sub() menu.btnYellow3.PerformClick(), Sub(popups)
+                                                                                                      siteButtonShown.Add(popups.btnYellow.Visible)
+                                                                                                      popups.CurrentBrowserPage = site & "ads"
+                                                                                                      popups.ShowPopupStatus()
+                                                                                                      siteButtonShown.Add(popups.btnYellow.Visible)
+                                                                                                      popups.btnRed.PerformClick()
+                                                                                                  End Sub)
+                              End Sub)
+            Assert.Equal({False, True}, siteButtonShown)
+
             ' The page's focused link opens the popup (the engine runs no script, so the test raises it)
             Visit(browser, "ads")
             CallMember(browser, "browserMain_NewWindow", browser.browserMain, popup)

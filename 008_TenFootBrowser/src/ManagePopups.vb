@@ -306,6 +306,7 @@ Public Class ManagePopups
             statusString = statusString + vbCrLf + RegionaliseText("managePopups12", "There is no current site")
             btnYellow.Visible = False
         Else
+            btnYellow.Visible = True
             ' Is the current page in the always deny or allow lists?
             If InList(denyPopupSites, siteAddress) Then
                 statusString = statusString + vbCrLf + RegionaliseText("managePopups6", "This site denies popups")

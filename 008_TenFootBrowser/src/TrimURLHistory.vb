@@ -183,6 +183,7 @@ Public Class TrimURLHistory
         Else
             ShowStatus(RegionaliseText("trimURLHistory4", "Press OK or Enter to delete URL history before given date"), True)
             lastKeyWasGreen = True
+            lastKeyWasYellow = False
         End If
     End Sub
     Private Sub btnGreen_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGreen.GotFocus
@@ -200,6 +201,7 @@ Public Class TrimURLHistory
         Else
             ShowStatus(RegionaliseText("trimURLHistory1", "Press OK or Enter to delete all URL history"), True)
             lastKeyWasYellow = True
+            lastKeyWasGreen = False
         End If
     End Sub
     Private Sub btnYellow_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnYellow.GotFocus

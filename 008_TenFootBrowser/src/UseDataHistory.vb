@@ -427,7 +427,8 @@ Public Class UseDataHistory
         ' now that we are cleared the user settings of the dataHistory in the settings.xml
         ' go through all the dates to look for the value being sought
         DataHistoryNode = tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory")
-        For Each singleDateNode In DataHistoryNode.SelectNodes("data")
+        ' A copy of the list is walked: removing nodes while walking the XPath list would skip them
+        For Each singleDateNode In DataHistoryNode.SelectNodes("data").Cast(Of Xml.XmlNode)().ToList()
             If singleDateNode.SelectSingleNode("text").InnerText = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex) Then
                 ' if showing all entries or the url matches the current page
                 If showingAllEntries OrElse singleDateNode.SelectSingleNode("url").InnerText.ToLower = CurrentBrowserPage.ToLower Then

@@ -134,7 +134,7 @@ Public Class UseFragment
                         Me.Close()
                         e.SuppressKeyPress = True
                     Case Keys.F3
-                        mReturnValue = listFragments.Items(listFragments.SelectedIndex)
+                        If btnYellow.Visible Then mReturnValue = listFragments.Items(listFragments.SelectedIndex)
                         Me.Close()
                         e.SuppressKeyPress = True
                     Case Keys.F4
@@ -222,7 +222,8 @@ Public Class UseFragment
     End Sub
 
     Private Sub btnGreen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGreen.Click
-        mReturnValue = listFragments.Items(listFragments.SelectedIndex)
+        ' The placeholder entry, listed when there are no fragments, is no fragment to return
+        If btnYellow.Visible Then mReturnValue = listFragments.Items(listFragments.SelectedIndex)
         Me.Close()
     End Sub
 
