@@ -103,9 +103,10 @@ Public Class Menu
             Me.Scale(New System.Drawing.SizeF(Screen.GetWorkingArea(Me).Width / 640, Screen.GetWorkingArea(Me).Width / 640))
             multFactor = (Me.Width / 620)
         End If
-        ' Centres it: (1280 - 930) / 2 = 175 left and (720 - 690) / 2 = 15 top.
-        Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        ' Centres it in the working area: (1280 - 930) / 2 = 175 from its left and (720 - 690) / 2
+        ' = 15 from its top.
+        Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         ' Uses the font captured before scaling: 15.75pt * 1.5 = 23.625, which CInt rounds to 24.
         Dim newFont As New System.Drawing.Font(originalFont.FontFamily, CInt(originalFont.SizeInPoints * multFactor), originalFont.Style)
@@ -147,7 +148,7 @@ Public Class Menu
     Private Sub Menu_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown, _
      btnRed1.KeyDown, btnRed2.KeyDown, btnRed3.KeyDown, btnRed4.KeyDown, btnGreen1.KeyDown, btnGreen2.KeyDown, _
      btnGreen3.KeyDown, btnGreen4.KeyDown, btnYellow1.KeyDown, btnYellow2.KeyDown, btnYellow3.KeyDown, _
-     btnYellow4.KeyDown, btnBlue1.KeyDown, btnBlue1.KeyDown, btnBlue1.KeyDown, btnGrey.KeyDown
+     btnYellow4.KeyDown, btnBlue1.KeyDown, btnBlue2.KeyDown, btnBlue3.KeyDown, btnGrey.KeyDown
         ' Shift, Alt and Ctrl pressed alone are ignored so they don't trigger a settings lookup.
         If e.KeyCode = Keys.ShiftKey Then Exit Sub
         If e.KeyCode = Keys.Menu Then Exit Sub

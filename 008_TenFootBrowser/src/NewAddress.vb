@@ -346,7 +346,7 @@ Public Class NewAddress
                     Else
                         ' We're part way in, so strip a letter to the left of where we started.
                         txtDataEntry.Text = txtDataEntry.Text.Substring(0, initialPosition - 1) & newText & txtDataEntry.Text.Substring(initialPosition)
-                        txtDataEntry.SelectionStart += newText.Length
+                        txtDataEntry.SelectionStart = initialPosition - 1 + newText.Length
                     End If
                 End If
             End If

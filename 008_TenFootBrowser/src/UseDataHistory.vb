@@ -382,7 +382,10 @@ Public Class UseDataHistory
 
             scaling = (Me.Width) / 640
             newFont = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * scaling), initialStatusLabelFont.Style)
+            ' the previous message's font is let go; the label's first font, which the sizes are scaled from, stays
+            Dim previousFont As Font = Me.labStatus.Font
             Me.labStatus.Font = newFont
+            If previousFont IsNot initialStatusLabelFont Then previousFont.Dispose()
             ' now the fix the width to the screen
             If (Me.labStatus.Width) > (Me.Width - 2 * statusMargin) Then
                 ' fix the width if too big, but keep the height to the text size

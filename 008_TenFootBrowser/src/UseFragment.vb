@@ -274,15 +274,19 @@ Public Class UseFragment
         ' Example: a form 1395 pixels wide gives about 2.18.
         scaleFactor = Me.Width / 640
         scaledValue = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * scaleFactor), initialStatusLabelFont.Style)
+        ' The previous message's font is let go; the label's first font, which the sizes are scaled from, stays
+        Dim previousFont As Font = labStatus.Font
         labStatus.Font = scaledValue
+        If previousFont IsNot initialStatusLabelFont Then previousFont.Dispose()
         ' AutoSize has just measured the one-line width. If that will not fit between the margins,
-        ' the label takes the full width between them and keeps the measured height.
+        ' the label takes the full width between them and the height of the wrapped lines.
         If labStatus.Width > Me.Width - 2 * statusMargin Then
             ' wrap the message so that it is centred and fits in the area between the left and right margins
             Dim h As Integer = labStatus.Height
             labStatus.AutoSize = False
             labStatus.Height = h
             labStatus.Width = Me.Width - 2 * statusMargin
+            labStatus.Height = labStatus.GetPreferredSize(New Size(labStatus.Width, 0)).Height
             labStatus.Left = statusMargin
             labStatus.Top = statusMargin
         Else
@@ -312,8 +316,9 @@ Public Class UseFragment
         nodeFragments = tfbSettings.UserDocument.DocumentElement.SelectSingleNode("fragments")
         Dim selectedFragment As Object = listFragments.Items(listFragments.SelectedIndex)
         ' Matching is by text, so every stored item equal to the highlighted entry is removed, and
-        ' the list is rebuilt and saved after each removal.
-        For Each itemNode As Xml.XmlNode In nodeFragments.SelectNodes("item")
+        ' the list is rebuilt and saved after each removal. A copy of the node list is walked, since
+        ' removing nodes while walking the XPath list would skip them.
+        For Each itemNode As Xml.XmlNode In nodeFragments.SelectNodes("item").Cast(Of Xml.XmlNode)().ToList()
             ' will end up deleting all nodes that match the ListFragment text
             ' typically there will be only one.
             ' In an ideal world we would find index of all nodes with that value 
