@@ -382,7 +382,10 @@ Public Class UseDataHistory
 
             scaling = (Me.Width) / 640
             newFont = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * scaling), initialStatusLabelFont.Style)
+            ' the previous message's font is let go; the label's first font, which the sizes are scaled from, stays
+            Dim previousFont As Font = Me.labStatus.Font
             Me.labStatus.Font = newFont
+            If previousFont IsNot initialStatusLabelFont Then previousFont.Dispose()
             ' now the fix the width to the screen
             If (Me.labStatus.Width) > (Me.Width - 2 * statusMargin) Then
                 ' fix the width if too big, but keep the height to the text size
@@ -427,7 +430,8 @@ Public Class UseDataHistory
         ' now that we are cleared the user settings of the dataHistory in the settings.xml
         ' go through all the dates to look for the value being sought
         DataHistoryNode = tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory")
-        For Each singleDateNode In DataHistoryNode.SelectNodes("data")
+        ' A copy of the list is walked: removing nodes while walking the XPath list would skip them
+        For Each singleDateNode In DataHistoryNode.SelectNodes("data").Cast(Of Xml.XmlNode)().ToList()
             If singleDateNode.SelectSingleNode("text").InnerText = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex) Then
                 ' if showing all entries or the url matches the current page
                 If showingAllEntries OrElse singleDateNode.SelectSingleNode("url").InnerText.ToLower = CurrentBrowserPage.ToLower Then
