@@ -10,14 +10,15 @@ Public Class MailReaderTests
     Implements IDisposable
 
     Private Const PersonalFile As String = "Personal.TenFootMailReaderSettings.xml"
+    Private Const RegionalFile As String = "Regional.TenFootMailReaderSettings.xml"
     Private Const Mailbox As String = "/tmp/tenfoot-pop3/home/tester/Maildir"
 
     Public Sub New()
-        DeleteSettings(PersonalFile)
+        DeleteSettings(PersonalFile, RegionalFile)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        DeleteSettings(PersonalFile)
+        DeleteSettings(PersonalFile, RegionalFile)
     End Sub
 
     ' Puts the server's mailbox back to the three test mails (the server itself is started before the tests)
@@ -165,6 +166,8 @@ Public Class MailReaderTests
                 Entry("title", Sub(f) Answer(f, "Renamed")),
                 Entry("address", Sub(f) Press(f, Keys.Enter)),
                 Entry("id", Sub(f) Press(f, Keys.Enter)),
+                Entry("password", Sub(f) Press(f, Keys.BrowserBack)),   ' Back a step and forward again: the password is still kept
+                Entry("id", Sub(f) Press(f, Keys.Enter)),
                 Entry("password", Sub(f)
                                       kept = f.txtDataEntry.Text
                                       Press(f, Keys.Enter)
@@ -187,6 +190,33 @@ Public Class MailReaderTests
         Finally
             form.Close()
         End Try
+    End Sub
+
+    ' A Y / N answer whose key holds both letters (a regional keypad): pressed again, the key steps to its next letter
+    <Fact>
+    Public Sub AOneLetterAnswerStepsThroughTheLettersOfItsKey()
+        WriteAccounts("Test")
+        WriteSettings(RegionalFile, "<TenFootMailReader><keysYesNo><key1Reg1>YN</key1Reg1></keysYesNo></TenFootMailReader>")
+        Dim form As TenFootMailReader.Main = OpenMain()
+        Dim answered As String = ""
+        Try
+            WithDialog(Sub() form.btnBlue.PerformClick(), Entry("changeAccount", Sub(f)
+                                                                                    Press(f, Keys.D1, Keys.D1)
+                                                                                    answered = f.txtDataEntry.Text
+                                                                                    f.btnRed.PerformClick()
+                                                                                End Sub))
+            Assert.Equal("N", answered)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    ' A subject with an encoded word that is not well formed is listed as it stands
+    <Fact>
+    Public Sub AMalformedEncodedWordIsLeftAsItStands()
+        Using titles As New ShowTitles
+            Assert.Equal("=?UTF-8?Q?50=_off?=", titles.RemoveDecoding("=?UTF-8?Q?50=_off?="))
+        End Using
     End Sub
 
     <Fact>

@@ -461,10 +461,10 @@ Public Class FormEntry
         If CType(Controls("lab" & inputChar & "T"), Label).Text = "" Then Exit Sub
 
         ' Stop the timer if still running
-        If oneCharacterOnly Then
+        timerCycle.Enabled = False
+        ' A one-character box is emptied for each new key; a repeat press of the same key cycles its letter instead
+        If oneCharacterOnly AndAlso Not (cycleKeys AndAlso lastKeyEntered = inputChar AndAlso txtDataEntry.SelectionStart > 0) Then
             txtDataEntry.Text = ""
-        Else
-            timerCycle.Enabled = False
         End If
 
         ' See if a selection has been made in the text box

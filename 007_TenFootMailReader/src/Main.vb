@@ -475,6 +475,7 @@ RedoPassword:
                     Return False
 
                 Case "+++Back+++" ' go back to previous screen
+                    If AccountPassword = RegionaliseText("main16", "Keep existing password") Then AccountPassword = keptPassword
                     GoTo RedoId
 
                 Case Else

@@ -463,7 +463,11 @@ Public Class ShowTitles
                 For QSBytes = 0 To PotentiallyQS.Length - 1
                     ' Checks to ensure that the length doesn't exceed the bytes.
                     If PotentiallyQS.Substring(QSBytes, 1) = "=" And (QSBytes + 2) < PotentiallyQS.Length Then
-                        BytesOut(QSout) = Convert.ToByte(PotentiallyQS.Substring(QSBytes + 1, 2), 16)
+                        Try
+                            BytesOut(QSout) = Convert.ToByte(PotentiallyQS.Substring(QSBytes + 1, 2), 16)
+                        Catch ex As Exception
+                            Return FromText
+                        End Try
                         QSBytes = QSBytes + 2
                     ElseIf PotentiallyQS.Substring(QSBytes, 1) = "_" Then
                         ' if the string contains an underscore, keep it as a space
