@@ -95,8 +95,8 @@ Public Class FormEntry
         End If
 
         ' Centre the form since the vertical screen resolution is important
-        Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         ' The setting is a percentage, so 100 gives full opacity 1.0.
         Opacity = tfbSettings.GetIntegerSetting("formEntryPageOpacity", 100) / 100

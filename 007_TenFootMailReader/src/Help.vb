@@ -44,8 +44,8 @@ Public Class Help
             Me.Scale(factoredSize)
             widthScale = Me.Width / 620
         End If
-        Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         Me.Opacity = tfbSettings.GetIntegerSetting("helpPageOpacity", 75) / 100
         ' The setting is RRGGBB hex; subtracting 0x1000000 sets alpha to FF, e.g. "FFFF00" gives

@@ -58,8 +58,8 @@ Public Class Main
         End If
 
         ' = = set the fonts and locations
-        Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         Dim newFont As Font = New Font(listEmailAccountsFont.FontFamily, CInt(listEmailAccountsFont.SizeInPoints * newFontSize), listEmailAccountsFont.Style)
         listEmailAccounts.Font = newFont
@@ -150,7 +150,7 @@ Public Class Main
     End Sub
 
     Private Sub MceRemote_ButtonPressed(ByVal actionToTake As String) Handles MceRemote.ButtonPressed
-        If closingMailReader = False Then
+        If closingMailReader Then
             ShowStatus("", False)
             closingMailReader = False
         End If
@@ -550,7 +550,8 @@ RedoPort:
                     userEntry.ErrorMessage = RegionaliseText("main8", "Port number is mandatory")
 
                 Case Else
-                    If IsNumeric(userEntry.FormValue) AndAlso CInt(userEntry.FormValue) > 1 Then
+                    If IsNumeric(userEntry.FormValue) AndAlso CDbl(userEntry.FormValue) > 1 AndAlso CDbl(userEntry.FormValue) <= 65535 _
+                    AndAlso CDbl(userEntry.FormValue) = Int(CDbl(userEntry.FormValue)) Then
                         AccountPort = CInt(userEntry.FormValue)
                         userEntry = Nothing
                     Else
@@ -765,6 +766,7 @@ Restart:
             End With
         Else
             tfbSettings.UserDocument.DocumentElement.SelectSingleNode("pop3").RemoveChild(existingAccountNode)
+            RemoveAuthentication(originalAccountName)
         End If
         tfbSettings.SaveUserSettings()
         BuildList()
@@ -860,7 +862,7 @@ Restart:
         numberOfAccounts = countAccounts
 
         If countAccounts = 0 Then
-            listEmailAccounts.Items.Add(RegionaliseText("main2", "No accounts defined yet"))
+            listEmailAccounts.Items.Add(RegionaliseText("main17", "No accounts defined yet"))
             btnGreen.Visible = False
             btnBlue.Visible = False
         Else

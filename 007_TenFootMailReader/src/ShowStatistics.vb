@@ -101,8 +101,8 @@ Public Class ShowStatistics
         End If
         ' Windows' Scale grows the label's maximum size with the form; Mono's leaves it as designed
         labStatistics.MaximumSize = New Size(CInt(DesignedMaximumSize.Width * ScaleFactor), CInt(DesignedMaximumSize.Height * ScaleFactor))
-        Me.Left = CType((Screen.GetWorkingArea(Me).Width - Me.Width) / 2, Integer)
-        Me.Top = CType((Screen.GetWorkingArea(Me).Height - Me.Height) / 2, Integer)
+        Me.Left = CType(Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2, Integer)
+        Me.Top = CType(Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2, Integer)
         Me.Opacity = tfbSettings.GetIntegerSetting("showStatisticsOpacity", 100) / 100
 
         ' CInt rounds the scaled point size, so 24pt at a factor of 2.25 becomes 54pt.
@@ -306,6 +306,7 @@ Public Class ShowStatistics
     Public Sub FinishUp()
         If gettingEmails Then
             stopGettingEmails = True
+            Exit Sub
         End If
         ' A disconnect failure, for example when the connection was never made, is ignored so the
         ' dialog always closes.

@@ -112,8 +112,8 @@ Public Class ShowText
         End If
 
         ' Centre the scaled form in the working area.
-        Me.Left = CType((Screen.GetWorkingArea(Me).Width - Me.Width) / 2, Integer)
-        Me.Top = CType((Screen.GetWorkingArea(Me).Height - Me.Height) / 2, Integer)
+        Me.Left = CType(Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2, Integer)
+        Me.Top = CType(Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2, Integer)
 
         ' Zero means nothing has been saved yet. FinishUp stores the size rounded to whole points.
         Dim newTextFontSize As Integer = tfbSettings.GetIntegerUserSetting("lastFontSize", 0)
@@ -567,7 +567,7 @@ Public Class ShowText
 
             .Font = newTextFont
 
-            HideCaret(.Handle)
+            If .WordWrap Then HideCaret(.Handle)
 
         End With
 
@@ -586,7 +586,7 @@ Public Class ShowText
             End If
             Dim newTextFont As Font = New Font(textFont.FontFamily, CType(textFont.SizeInPoints - 2, Integer), textFont.Style)
             .Font = newTextFont
-            HideCaret(.Handle)
+            If .WordWrap Then HideCaret(.Handle)
 
         End With
 

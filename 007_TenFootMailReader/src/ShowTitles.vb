@@ -39,8 +39,8 @@ Public Class ShowTitles
             Me.Scale(newScale)
             scaleFactor = Me.Width / 620
         End If
-        Me.Left = CInt((Screen.GetWorkingArea(Me).Width - Me.Width) / 2)
-        Me.Top = CInt((Screen.GetWorkingArea(Me).Height - Me.Height) / 2)
+        Me.Left = CInt(Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2)
+        Me.Top = CInt(Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2)
 
         ' Scale moves and resizes the controls but leaves their fonts alone, so the fonts are
         ' rebuilt here. For example, 15.75 pt × 2.25 gives 35.4, and CInt rounds that to 35 pt.
@@ -367,7 +367,7 @@ Public Class ShowTitles
     Public Function GetPlainText(ByVal message As RxMailMessage) As String
         If IsNotEmpty(message.Body) AndAlso message.ContentType.MediaType = "text/plain" Then
             ' no MIME, this message has a Body (root format of this class library)
-            Dim charactersInArray(message.Body.Length) As Byte
+            Dim charactersInArray(message.Body.Length - 1) As Byte
             Dim i As Integer
             For i = 0 To message.Body.Length - 1
                 ' Asc turns each character back into a single byte so that BodyEncoding can decode
