@@ -95,8 +95,8 @@ Public Class FormEntry
         End If
 
         ' Centre the form since the vertical screen resolution is important
-        Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         ' The setting is a percentage, so 100 gives full opacity 1.0.
         Opacity = tfbSettings.GetIntegerSetting("formEntryPageOpacity", 100) / 100
@@ -461,10 +461,10 @@ Public Class FormEntry
         If CType(Controls("lab" & inputChar & "T"), Label).Text = "" Then Exit Sub
 
         ' Stop the timer if still running
-        If oneCharacterOnly Then
+        timerCycle.Enabled = False
+        ' A one-character box is emptied for each new key; a repeat press of the same key cycles its letter instead
+        If oneCharacterOnly AndAlso Not (cycleKeys AndAlso lastKeyEntered = inputChar AndAlso txtDataEntry.SelectionStart > 0) Then
             txtDataEntry.Text = ""
-        Else
-            timerCycle.Enabled = False
         End If
 
         ' See if a selection has been made in the text box
