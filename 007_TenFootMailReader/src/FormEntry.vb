@@ -593,7 +593,10 @@ Public Class FormEntry
         ' font becomes about 35.4pt.
         Dim sizeFactor As Double = Me.Width / 640
         Dim newLabelFont As New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * sizeFactor), initialStatusLabelFont.Style)
+        Dim oldFont As Font = labStatus.Font
         labStatus.Font = newLabelFont
+        ' The replaced font is freed, but for the designer's one that each message scales from
+        If oldFont IsNot initialStatusLabelFont Then oldFont.Dispose()
 
         ' When the label would not fit inside the margins, it takes the full width between them at
         ' the left. Otherwise it sits against the right margin.

@@ -802,7 +802,10 @@ Restart:
         Dim newFont As Font = New Font(initialStatusLabelFont.FontFamily, _
                                             CSng(initialStatusLabelFont.Size * scaleFactor), _
                                             initialStatusLabelFont.Style)
+        Dim oldFont As Font = labStatus.Font
         labStatus.Font = newFont
+        ' The replaced font is freed, but for the designer's one that each message scales from
+        If oldFont IsNot initialStatusLabelFont Then oldFont.Dispose()
         If labStatus.Width > (Me.Width - (2 * statusMargin)) Then
             Dim savedLabHeight As Integer = labStatus.Height
             labStatus.AutoSize = False

@@ -486,7 +486,10 @@ Public Class ShowText
         ' Always scale from the font saved at load, so repeated messages do not compound. At a
         ' form width of 1440, 15.75 pt times 2.25 gives about 35.4 pt.
         messageFont = New Font(initialStatusLabelFont.FontFamily, CType(initialStatusLabelFont.Size * prop, Single), initialStatusLabelFont.Style)
+        Dim oldFont As Font = labStatus.Font
         labStatus.Font = messageFont
+        ' The replaced font is freed, but for the designer's one that each message scales from
+        If oldFont IsNot initialStatusLabelFont Then oldFont.Dispose()
 
         If labStatus.Width > (Me.Width - (2 * statusMargin)) Then
             ' Turn on word wrapping.
