@@ -376,6 +376,20 @@ Public Class BTClientTests
     End Sub
 
     <Fact>
+    Public Sub ByteTotalsPast2GBAreKeptAndShownInMb()
+        MakeTorrent("big.bin", False)
+        ' As an earlier run saved them: 3,000,000,000 bytes down and 1,048,576 up
+        StartClient("<torrents><torrent><fileName>big.bin.torrent</fileName><uploadedBytes>1048576</uploadedBytes><downloadedBytes>3000000000</downloadedBytes>" &
+                    "<startTime/><finishTime/><elapsedTime>0</elapsedTime><status>Started</status><problemFound/><downloadName>big.bin</downloadName>" &
+                    "<numberOfFiles>1</numberOfFiles><elapsedToFinishDownloading>0</elapsedToFinishDownloading><elapsedToFinishSeeding>0</elapsedToFinishSeeding></torrent></torrents>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 1 AndAlso form.pnlTorrent.Visible))
+        Assert.Equal("3000000000", SavedRecord("big.bin.torrent", "downloadedBytes"))
+        Press(Keys.Right)
+        Assert.Contains("Downloaded data: 2,861.02Mb", form.labTorrentDetail.Text)
+        Assert.Contains("Uploaded data: 1.00Mb", form.labTorrentDetail.Text)
+    End Sub
+
+    <Fact>
     Public Sub F1ShowsTheHelpOfTheShownPage()
         MakeTorrent("one.bin", False)
         StartClient("")

@@ -2162,12 +2162,12 @@ Public Class Main
                             End If
 
                             swT.Append(RegionaliseText("torrent5", "Downloaded data") & ": ")
-                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).downloadedBytes / 1024)
+                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).downloadedBytes / (1024 * 1024))
                             swT.Append("Mb")
                             swT.Append(vbCrLf)
 
                             swT.Append(RegionaliseText("torrent7", "Uploaded data") & ": ")
-                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).uploadedBytes / 1024)
+                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).uploadedBytes / (1024 * 1024))
                             swT.Append("Mb")
                             swT.Append(vbCrLf)
 

@@ -10,10 +10,10 @@ Public Class TorrentSetting
     Private mFileName As String = ""
 
     ''' <summary>
-    ''' Integer byte counts hold at most 2,147,483,647.
+    ''' Byte counts are Long, as the totals they are saved from, so counts past 2 GB are kept.
     ''' </summary>
-    Private mUploadedBytes As Integer = 0
-    Private mDownloadedBytes As Integer = 0
+    Private mUploadedBytes As Long = 0
+    Private mDownloadedBytes As Long = 0
     Private mFirstStarted As Date = Nothing
     Private mStartTime As Date = Nothing
     Private mStatus As String = "Unknown"
@@ -225,21 +225,21 @@ Public Class TorrentSetting
     End Property
 
 
-    Public Property UploadedBytes() As Integer
+    Public Property UploadedBytes() As Long
         Get
             Return mUploadedBytes
         End Get
-        Set(ByVal value As Integer)
+        Set(ByVal value As Long)
             mUploadedBytes = value
         End Set
     End Property
 
 
-    Public Property DownloadedBytes() As Integer
+    Public Property DownloadedBytes() As Long
         Get
             Return mDownloadedBytes
         End Get
-        Set(ByVal Value As Integer)
+        Set(ByVal Value As Long)
             mDownloadedBytes = Value
         End Set
     End Property
