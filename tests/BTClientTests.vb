@@ -365,14 +365,59 @@ Public Class BTClientTests
         File.Delete(Path.Combine(folder, "Torrents", "nonew.torrent"))
         Assert.True(PumpUntil(Function() numberOfTorrents = 2))
 
+        Dim managers As MonoTorrent.Client.TorrentManager() = {myTorrents(0).torrentManager, myTorrents(1).torrentManager}
         WriteTorrentFile("stop.torrent", {})
         Assert.True(PumpUntil(Function() numberOfTorrents = 0))
         Assert.StartsWith("Processing is stopped by a stop.torrent file in folder", form.labMessage.Text)
-        Assert.Equal({TorrentState.Stopped, TorrentState.Stopped}, {StateOf(0), StateOf(1)})
+        Assert.Equal({TorrentState.Stopped, TorrentState.Stopped}, {managers(0).State, managers(1).State})
         File.Delete(Path.Combine(folder, "Torrents", "stop.torrent"))
         Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Downloading AndAlso StateOf(1) = TorrentState.Downloading))
         CallMember(form, "UpdateScreenTimer_Tick", form, EventArgs.Empty)
         Assert.Equal(2, File.ReadAllLines(Path.Combine(folder, "new.bin.log")).Length)
+    End Sub
+
+    <Fact>
+    Public Sub AStopFileFoundInTheMiddleOfADisplayUpdateStopsAllAtTheNextScan()
+        MakeTorrent("one.bin", False)
+        ' No display ticks but the one made below
+        StartClient("<displayUpdateInterval>60</displayUpdateInterval>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 1))
+        WriteTorrentFile("stop.torrent", {})
+        ' The scan comes due meanwhile, so the display update's DoEvents runs it
+        Thread.Sleep(1500)
+        ' A UI thread still held after 10 seconds is let go, so that the test ends
+        Dim updated As Boolean = False, heldUp As Boolean = False
+        Dim watchdog As New Thread(Sub()
+                                       Thread.Sleep(10000)
+                                       If Not updated Then
+                                           heldUp = True
+                                           processingTorrents = False
+                                           updatingScreen = False
+                                       End If
+                                   End Sub)
+        watchdog.Start()
+        CallMember(form, "UpdateScreenTimer_Tick", form, EventArgs.Empty)
+        updated = True
+        Assert.False(heldUp)
+        Assert.True(PumpUntil(Function() numberOfTorrents = 0))
+        Assert.StartsWith("Processing is stopped by a stop.torrent file in folder", form.labMessage.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TorrentsLeftAfterAStopStartWithTheirOwnData()
+        MakeTorrent("gone.bin", True)
+        MakeTorrent("kept.bin", False)
+        ' Each scan is the only timer here
+        StartClient("<maximumConcurrentDownloads>2</maximumConcurrentDownloads><displayUpdateInterval>60</displayUpdateInterval>")
+        Assert.True(PumpUntil(Function() numberOfTorrents = 2 AndAlso StateOf(0) = TorrentState.Seeding))
+        WriteTorrentFile("stop.torrent", {})
+        Assert.True(PumpUntil(Function() numberOfTorrents = 0))
+        File.Delete(Path.Combine(folder, "Torrents", "gone.bin.torrent"))
+        File.Delete(Path.Combine(folder, "Torrents", "stop.torrent"))
+        Assert.True(PumpUntil(Function() numberOfTorrents = 1 AndAlso myTorrents(0).status = "Started"))
+        Assert.Equal("kept.bin", myTorrents(0).torrentManager.Torrent.Name)
+        Assert.Equal("kept.bin", SavedRecord("kept.bin.torrent", "downloadName"))
+        Assert.True(PumpUntil(Function() StateOf(0) = TorrentState.Downloading))
     End Sub
 
     <Fact>

@@ -991,18 +991,25 @@ Public Class Main
                 ' stopTheClient makes the stopping of torrents run once per appearance of
                 ' stop.torrent. It is cleared when a scan finds the file gone.
                 If Not stopTheClient Then
+                    ' A scan run from the DoEvents of a display update cannot wait for that
+                    ' update, which is further up this same thread, so it leaves the stop to the
+                    ' next scan
+                    If processingTorrents OrElse updatingScreen Then
+                        CheckFolderTimer.Enabled = True
+                        Exit Sub
+                    End If
                     stopTheClient = True
-                    ' Wait for any torrent processing to stop
-                    Do While processingTorrents OrElse updatingScreen
-                        Threading.Thread.Sleep(500)
-                    Loop
                     ' Disable timer for updating screen
                     UpdateScreenTimer.Enabled = False
                     ' Save states
                     For i As Integer = 0 To numberOfTorrents - 1
                         SaveTorrentDataToSettings(i)
                         ' Shut down any torrents that are started
-                        If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop()
+                        If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop().WaitOne()
+                        ' The rescan may put another file in this entry, so each manager is
+                        ' released here and every file gets its own when it starts again
+                        If myTorrents(i).torrentManager IsNot Nothing Then engine.Unregister(myTorrents(i).torrentManager)
+                        myTorrents(i).torrentManager = Nothing
                         ' The rescan opens each log again, so it is closed here
                         If myTorrents(i).logStream IsNot Nothing Then myTorrents(i).logStreamWriter.Close()
                         myTorrents(i).logStream = Nothing
@@ -1525,8 +1532,8 @@ Public Class Main
 
         'Reenable the UpdateScreentimer
         UpdateScreenTimer.Enabled = True
-        ' Cleared last. The stop.torrent handling in CheckFolderTimer_Tick waits on this flag
-        ' before stopping torrents.
+        ' Cleared last. The stop.torrent handling in CheckFolderTimer_Tick leaves the stop to a
+        ' later scan while this flag is set.
         processingTorrents = False
     End Sub
 

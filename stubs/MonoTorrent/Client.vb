@@ -31,6 +31,11 @@ Namespace MonoTorrent.Client
             mManagers.Add(manager)
         End Sub
 
+        Public Sub Unregister(ByVal manager As TorrentManager)
+            If manager.State <> TorrentState.Stopped Then Throw New TorrentException("The manager must be stopped before it can be unregistered")
+            mManagers.Remove(manager)
+        End Sub
+
         ' Stops every registered manager
         Public Sub Dispose() Implements IDisposable.Dispose
             For Each manager As TorrentManager In mManagers
