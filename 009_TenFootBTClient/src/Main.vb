@@ -1597,14 +1597,14 @@ Public Class Main
     ''' </summary>
     Private Sub ConnectionManager_PeerConnected(ByVal sender As Object, ByVal e As PeerConnectionEventArgs)
         If e.PeerID Is Nothing Then Exit Sub
-        SyncLock e.PeerID
+        SyncLock myPeers
             myPeers.Add(e.PeerID)
         End SyncLock
     End Sub
 
     Private Sub ConnectionManager_PeerDisconnected(ByVal sender As Object, ByVal e As PeerConnectionEventArgs)
         If e.PeerID Is Nothing Then Exit Sub
-        SyncLock e.PeerID
+        SyncLock myPeers
             Try
                 myPeers.Remove(e.PeerID)
             Catch ex As Exception
@@ -1870,11 +1870,17 @@ Public Class Main
                 ' myPeers holds connected peers of every torrent, so each entry is filtered by its
                 ' TorrentManager. The Nothing and IsValid checks drop entries that no longer stand
                 ' for a live connection.
-                For i As Integer = 0 To myPeers.Count - 1
+                ' The engine's threads change the list, so it is walked in a copy taken under
+                ' the same lock as their changes.
+                Dim peers() As PeerId
+                SyncLock myPeers
+                    peers = myPeers.ToArray
+                End SyncLock
+                For i As Integer = 0 To peers.Length - 1
 
-                    If myPeers(i) IsNot Nothing Then
-                        SyncLock myPeers(i)
-                            Dim thisPeer As PeerId = myPeers(i)
+                    If peers(i) IsNot Nothing Then
+                        SyncLock peers(i)
+                            Dim thisPeer As PeerId = peers(i)
 
                             If thisPeer.IsValid AndAlso thisPeer.TorrentManager.Equals(myTorrents(TorrentNumber).torrentManager) Then
                                 'check whether the peer is a seeder or leecher
