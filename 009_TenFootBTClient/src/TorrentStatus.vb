@@ -129,6 +129,9 @@ Public Class TorrentStatus
                     Case Keys.F4
                         btnYellow.PerformClick()
                         e.SuppressKeyPress = True
+                    Case Keys.F5
+                        btnBlue.PerformClick()
+                        e.SuppressKeyPress = True
                 End Select
             End If
         End If

@@ -544,7 +544,7 @@ Partial Class Tuning
         Me.nupdPort.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.nupdPort.ForeColor = System.Drawing.Color.White
         Me.nupdPort.Location = New System.Drawing.Point(9, 180)
-        Me.nupdPort.Maximum = New Decimal(New Integer() {99999, 0, 0, 0})
+        Me.nupdPort.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.nupdPort.Minimum = New Decimal(New Integer() {6000, 0, 0, 0})
         Me.nupdPort.Name = "nupdPort"
         Me.nupdPort.Size = New System.Drawing.Size(84, 31)

@@ -280,7 +280,7 @@ Public Class Tuning
 
         ' NumericUpDown.Value throws when the value falls outside Minimum..Maximum. Every numeric
         ' property must therefore be set within its control's range before the form loads. For
-        ' example, PortNumber must be 6000 to 99999, StopSeedingAtRatio 50 to 1000 and
+        ' example, PortNumber must be 6000 to 65535, StopSeedingAtRatio 50 to 1000 and
         ' MaximumConnections 20 to 150.
         nupdMaxDLRate.Value = mMaximumDownloadRate
         nupdMaxULRate.Value = mMaximumUploadRate
