@@ -991,18 +991,25 @@ Public Class Main
                 ' stopTheClient makes the stopping of torrents run once per appearance of
                 ' stop.torrent. It is cleared when a scan finds the file gone.
                 If Not stopTheClient Then
+                    ' A scan run from the DoEvents of a display update cannot wait for that
+                    ' update, which is further up this same thread, so it leaves the stop to the
+                    ' next scan
+                    If processingTorrents OrElse updatingScreen Then
+                        CheckFolderTimer.Enabled = True
+                        Exit Sub
+                    End If
                     stopTheClient = True
-                    ' Wait for any torrent processing to stop
-                    Do While processingTorrents OrElse updatingScreen
-                        Threading.Thread.Sleep(500)
-                    Loop
                     ' Disable timer for updating screen
                     UpdateScreenTimer.Enabled = False
                     ' Save states
                     For i As Integer = 0 To numberOfTorrents - 1
                         SaveTorrentDataToSettings(i)
                         ' Shut down any torrents that are started
-                        If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop()
+                        If myTorrents(i).status = "Started" Then myTorrents(i).torrentManager.Stop().WaitOne()
+                        ' The rescan may put another file in this entry, so each manager is
+                        ' released here and every file gets its own when it starts again
+                        If myTorrents(i).torrentManager IsNot Nothing Then engine.Unregister(myTorrents(i).torrentManager)
+                        myTorrents(i).torrentManager = Nothing
                         ' The rescan opens each log again, so it is closed here
                         If myTorrents(i).logStream IsNot Nothing Then myTorrents(i).logStreamWriter.Close()
                         myTorrents(i).logStream = Nothing
@@ -1525,8 +1532,8 @@ Public Class Main
 
         'Reenable the UpdateScreentimer
         UpdateScreenTimer.Enabled = True
-        ' Cleared last. The stop.torrent handling in CheckFolderTimer_Tick waits on this flag
-        ' before stopping torrents.
+        ' Cleared last. The stop.torrent handling in CheckFolderTimer_Tick leaves the stop to a
+        ' later scan while this flag is set.
         processingTorrents = False
     End Sub
 
@@ -1590,14 +1597,14 @@ Public Class Main
     ''' </summary>
     Private Sub ConnectionManager_PeerConnected(ByVal sender As Object, ByVal e As PeerConnectionEventArgs)
         If e.PeerID Is Nothing Then Exit Sub
-        SyncLock e.PeerID
+        SyncLock myPeers
             myPeers.Add(e.PeerID)
         End SyncLock
     End Sub
 
     Private Sub ConnectionManager_PeerDisconnected(ByVal sender As Object, ByVal e As PeerConnectionEventArgs)
         If e.PeerID Is Nothing Then Exit Sub
-        SyncLock e.PeerID
+        SyncLock myPeers
             Try
                 myPeers.Remove(e.PeerID)
             Catch ex As Exception
@@ -1863,11 +1870,17 @@ Public Class Main
                 ' myPeers holds connected peers of every torrent, so each entry is filtered by its
                 ' TorrentManager. The Nothing and IsValid checks drop entries that no longer stand
                 ' for a live connection.
-                For i As Integer = 0 To myPeers.Count - 1
+                ' The engine's threads change the list, so it is walked in a copy taken under
+                ' the same lock as their changes.
+                Dim peers() As PeerId
+                SyncLock myPeers
+                    peers = myPeers.ToArray
+                End SyncLock
+                For i As Integer = 0 To peers.Length - 1
 
-                    If myPeers(i) IsNot Nothing Then
-                        SyncLock myPeers(i)
-                            Dim thisPeer As PeerId = myPeers(i)
+                    If peers(i) IsNot Nothing Then
+                        SyncLock peers(i)
+                            Dim thisPeer As PeerId = peers(i)
 
                             If thisPeer.IsValid AndAlso thisPeer.TorrentManager.Equals(myTorrents(TorrentNumber).torrentManager) Then
                                 'check whether the peer is a seeder or leecher
@@ -2162,12 +2175,12 @@ Public Class Main
                             End If
 
                             swT.Append(RegionaliseText("torrent5", "Downloaded data") & ": ")
-                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).downloadedBytes / 1024)
+                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).downloadedBytes / (1024 * 1024))
                             swT.Append("Mb")
                             swT.Append(vbCrLf)
 
                             swT.Append(RegionaliseText("torrent7", "Uploaded data") & ": ")
-                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).uploadedBytes / 1024)
+                            swT.AppendFormat("{0:#,##0.00}", myTorrents(myTorrent).uploadedBytes / (1024 * 1024))
                             swT.Append("Mb")
                             swT.Append(vbCrLf)
 
