@@ -41,8 +41,8 @@ Public Class LauncherTests
         WriteSettings("TenFootLauncherSettings.xml", "<settings>" & settings & "</settings>")
         Dim form As New TenFootLauncher.Main
         form.Show()
-        ' Its first activation minimises it
-        PumpUntil(Function() Not CBool(GetMember(form, "firstActive")))
+        ' Its first activation minimises it, and it is restored only once the window manager has done so
+        PumpUntil(Function() Not CBool(GetMember(form, "firstActive")) AndAlso form.WindowState = FormWindowState.Minimized)
         form.WindowState = FormWindowState.Normal
         Assert.True(PumpUntil(Function() form.WindowState = FormWindowState.Normal))
         Return form
@@ -216,7 +216,7 @@ Public Class LauncherTests
             ' It minimises itself when first activated, so it is activated until it stays shown, as a user would
             Assert.True(PumpUntil(Function() FindWindow(Nothing, "Ten Foot Launcher") <> IntPtr.Zero, 20000))
             Assert.True(PumpUntil(Function()
-                                      Xdotool("search --name ""^Ten Foot Launcher$"" windowactivate --sync")
+                                      Xdotool("search --name ""^Ten Foot Launcher$"" windowactivate")
                                       Threading.Thread.Sleep(1000)
                                       Return Xdotool("search --onlyvisible --name ""^Ten Foot Launcher$""") = 0
                                   End Function, 10000))
