@@ -168,23 +168,19 @@ Public Class LauncherTests
     Public Sub HelpShowsTheLauncherHelpTextOnlyWhenThereIsOne()
         Dim form As TenFootLauncher.Main = OpenLauncher("<launcherHelp>How to use the launcher</launcherHelp>")
         Dim shown As String = Nothing
-        Dim reader As New Timer With {.Interval = 50}
-        AddHandler reader.Tick, Sub()
-                                    For Each help As TenFootLauncher.Help In Application.OpenForms.OfType(Of TenFootLauncher.Help).ToList
-                                        shown = help.txtHelp.Text
-                                        help.Close()
-                                    Next
-                                End Sub
         Try
             form.listActions.SelectedIndex = 1
-            reader.Start()
-            form.btnGreen.PerformClick()
+            WhileTicking(50, Sub()
+                                 For Each help As TenFootLauncher.Help In Application.OpenForms.OfType(Of TenFootLauncher.Help).ToList
+                                     shown = help.txtHelp.Text
+                                     help.Close()
+                                 Next
+                             End Sub, Sub() form.btnGreen.PerformClick())
             Assert.Equal("How to use the launcher", shown)
 
             TenFootLauncher.Module1.tfbSettings = New TenFootClasses.ProgramSettings("", "", "", "")
             Assert.Empty(AnswerDialogs(Sub() form.btnGreen.PerformClick()))
         Finally
-            reader.Dispose()
             CloseLauncher(form)
         End Try
     End Sub

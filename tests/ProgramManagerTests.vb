@@ -185,19 +185,15 @@ Public Class ProgramManagerTests
         WriteSettings(PersonalSettings, "<settings><programManagerHelp>How to use the program manager</programManagerHelp></settings>")
         Dim manager As Main = OpenProgramManager()
         Dim shownText As String = Nothing
-        Dim watcher As New Timer With {.Interval = 100}
-        AddHandler watcher.Tick, Sub()
-                                     For Each helpForm As Help In Application.OpenForms.OfType(Of Help).ToList
-                                         shownText = helpForm.txtHelp.Text
-                                         helpForm.Close()
-                                     Next
-                                 End Sub
         Try
-            watcher.Start()
-            CallMember(manager, "Main_KeyDown", manager, New KeyEventArgs(Keys.F1))
+            WhileTicking(100, Sub()
+                                  For Each helpForm As Help In Application.OpenForms.OfType(Of Help).ToList
+                                      shownText = helpForm.txtHelp.Text
+                                      helpForm.Close()
+                                  Next
+                              End Sub, Sub() CallMember(manager, "Main_KeyDown", manager, New KeyEventArgs(Keys.F1)))
             Assert.Equal("How to use the program manager", shownText)
         Finally
-            watcher.Dispose()
             CloseProgramManager(manager)
             DeleteSettings(PersonalSettings)
         End Try

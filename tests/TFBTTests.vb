@@ -71,20 +71,12 @@ Public Class TFBTTests
     Private Function Submit(ByVal torrentPath As String) As List(Of String)
         Dim texts As New List(Of String)
         Dim watch As Stopwatch = Stopwatch.StartNew
-        Dim watcher As New Timer With {.Interval = 50}
-        AddHandler watcher.Tick, Sub()
-                                     For Each dialog As TFBT.Main In Application.OpenForms.OfType(Of TFBT.Main).ToList
-                                         If texts.LastOrDefault <> dialog.labMessage.Text Then texts.Add(dialog.labMessage.Text)
-                                         If Not TFBT.Module1.autoClose OrElse watch.ElapsedMilliseconds > 10000 Then CallMember(dialog, "Main_KeyDown", dialog, New KeyEventArgs(Keys.Enter))
-                                     Next
-                                 End Sub
-        watcher.Start()
-        Try
-            RunWithArguments(AddressOf TFBT.Module1.Main, torrentPath)
-        Finally
-            watcher.Stop()
-            watcher.Dispose()
-        End Try
+        WhileTicking(50, Sub()
+                             For Each dialog As TFBT.Main In Application.OpenForms.OfType(Of TFBT.Main).ToList
+                                 If texts.LastOrDefault <> dialog.labMessage.Text Then texts.Add(dialog.labMessage.Text)
+                                 If Not TFBT.Module1.autoClose OrElse watch.ElapsedMilliseconds > 10000 Then CallMember(dialog, "Main_KeyDown", dialog, New KeyEventArgs(Keys.Enter))
+                             Next
+                         End Sub, Sub() RunWithArguments(AddressOf TFBT.Module1.Main, torrentPath))
         Return texts
     End Function
 

@@ -65,22 +65,14 @@ Public Module TestSupport
     Public Function AnswerDialogs(ByVal action As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
         Dim seen As New List(Of String)
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim watcher As New Timer With {.Interval = 100}
-        AddHandler watcher.Tick, Sub()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                         If Not before.Contains(f) AndAlso f.Modal Then
-                                             seen.Add(DialogText(f))
-                                             f.DialogResult = result
-                                         End If
-                                     Next
-                                 End Sub
-        watcher.Start()
-        Try
-            action()
-        Finally
-            watcher.Stop()
-            watcher.Dispose()
-        End Try
+        WhileTicking(100, Sub()
+                              For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                  If Not before.Contains(f) AndAlso f.Modal Then
+                                      seen.Add(DialogText(f))
+                                      f.DialogResult = result
+                                  End If
+                              Next
+                          End Sub, action)
         Return seen
     End Function
 
@@ -88,16 +80,23 @@ Public Module TestSupport
     ' user would. Each is activated first, as a window manager would do it (there is none in most tests).
     Public Sub WithDialog(Of T As Form)(ByVal action As Action, ByVal ParamArray onDialogs() As Action(Of T))
         Dim handled As New List(Of T)
-        Dim watcher As New Timer With {.Interval = 100}
-        AddHandler watcher.Tick, Sub()
-                                     For Each dialog As T In Application.OpenForms.OfType(Of T).ToList
-                                         If dialog.Visible AndAlso Not handled.Contains(dialog) AndAlso handled.Count < onDialogs.Length Then
-                                             handled.Add(dialog)
-                                             CallMember(dialog, "OnActivated", EventArgs.Empty)
-                                             onDialogs(handled.Count - 1)(dialog)
-                                         End If
-                                     Next
-                                 End Sub
+        WhileTicking(100, Sub()
+                              For Each dialog As T In Application.OpenForms.OfType(Of T).ToList
+                                  If dialog.Visible AndAlso Not handled.Contains(dialog) AndAlso handled.Count < onDialogs.Length Then
+                                      handled.Add(dialog)
+                                      CallMember(dialog, "OnActivated", EventArgs.Empty)
+                                      onDialogs(handled.Count - 1)(dialog)
+                                  End If
+                              Next
+                          End Sub, action)
+        Xunit.Assert.Equal(onDialogs.Length, handled.Count)
+    End Sub
+
+    ' Runs the action with onTick called every interval (milliseconds) by the message loop, which modal
+    ' dialogs and a program's own loop keep running
+    Public Sub WhileTicking(ByVal interval As Integer, ByVal onTick As Action, ByVal action As Action)
+        Dim watcher As New Timer With {.Interval = interval}
+        AddHandler watcher.Tick, Sub() onTick()
         watcher.Start()
         Try
             action()
@@ -105,7 +104,6 @@ Public Module TestSupport
             watcher.Stop()
             watcher.Dispose()
         End Try
-        Xunit.Assert.Equal(onDialogs.Length, handled.Count)
     End Sub
 
     Private Function DialogText(ByVal f As Form) As String
