@@ -90,7 +90,7 @@ Public Class TFComponents
         End Function
 
         <DllImport("user32.dll")> _
-        Private Shared Function GetRawInputData(ByVal hRawInput As IntPtr, ByVal uiCommand As Int32, ByVal pData As IntPtr, ByRef byRefpcbSize As Int32, ByVal cbSizeHeader As Int32) As Int32
+        Private Shared Function GetRawInputData(ByVal hRawInput As IntPtr, ByVal uiCommand As Int32, ByVal pData As IntPtr, ByRef pcbSize As Int32, ByVal cbSizeHeader As Int32) As Int32
         End Function
 
         Private Const WM_KEYDOWN As Integer = &H100
@@ -272,7 +272,7 @@ Public Class TFComponents
                 If LogFile <> "" Then
                     ' The file sits in the user's documents folder. Append creates it if missing.
                     Dim LogStream As New IO.FileStream( _
-                        Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\" & TFBSettings.GetStringSetting(FileNameSetting), _
+                        Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\" & LogFile, _
                         IO.FileMode.Append)
                     ' ASCII encoding turns non-ASCII characters in the log text into '?'.
                     Dim FileWriter As New IO.StreamWriter(LogStream, System.Text.Encoding.ASCII)
