@@ -28,7 +28,7 @@ Public Class Help
         HideCaret(txtHelp.Handle)
     End Sub
 
-    Private Sub MoreInfo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Help_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim mySZ As Drawing.SizeF
 
         Dim oldFont As System.Drawing.Font = Me.txtHelp.Font
@@ -77,7 +77,7 @@ Public Class Help
         End If
     End Sub
 
-    Private Sub txtStatus_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtHelp.MouseDown
+    Private Sub txtHelp_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtHelp.MouseDown
         Me.Close()
     End Sub
 
@@ -100,7 +100,7 @@ Public Class Help
         End Select
     End Sub
 
-    Private Sub Help_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtHelp.KeyDown
+    Private Sub txtHelp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtHelp.KeyDown
         Dim currentFirstCharOffset As Integer
         Dim currentFirstCharLine As Integer
 
