@@ -36,7 +36,7 @@ Public Class Rename
         End Set
     End Property
 
-    Private Sub NewAddress_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Rename_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim scalePercent As Double
         Dim small As Font, large As Font, verylarge As Font, medium As Font
         Dim scaledFont As Font
@@ -111,7 +111,7 @@ Public Class Rename
         txtDataEntry.SelectionStart = mFileName.Length
     End Sub
 
-    Private Sub NewAddress_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
+    Private Sub Rename_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
         Handles Me.KeyDown, btnGreen.KeyDown, btnRed.KeyDown, txtDataEntry.KeyDown
 
         ' A modifier pressed alone is ignored, so combinations such as Shift+8 arrive with the
@@ -207,7 +207,7 @@ Public Class Rename
     End Sub
 
     'Handled in rename box too
-    Private Sub NewAddress_Keypress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress, txtDataEntry.KeyPress
+    Private Sub Rename_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress, txtDataEntry.KeyPress
         ' Digits never reach the text box directly. They enter only through ProcessNumber.
         If e.KeyChar.ToString >= "0" AndAlso e.KeyChar.ToString <= "9" Then
             e.Handled = True
