@@ -54,9 +54,9 @@ Public Class Rename
         ' The working area's width is compared with 640 and its height with 480, and the smaller
         ' ratio is used so the whole form fits. For a 1920x1080 area, the ratios are 3 and 2.25,
         ' so the form scales by 2.25.
-        Dim scaleVertical As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640)
-        Dim scaleHorizontal As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480)
-        If scaleVertical > scaleHorizontal Then
+        Dim scaleHorizontal As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640)
+        Dim scaleVertical As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480)
+        If scaleHorizontal > scaleVertical Then
             Me.Scale(New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480, System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480))
             ' Scale moves and resizes controls but leaves fonts alone. This factor, taken from the
             ' resulting size, is applied to the fonts below.
