@@ -37,7 +37,7 @@ Public Class Rename
     End Property
 
     Private Sub Rename_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim scalePercent As Double
+        Dim scaleFactor As Double
         Dim small As Font, large As Font, verylarge As Font, medium As Font
         Dim scaledFont As Font
         small = txtDataEntry.Font
@@ -60,10 +60,10 @@ Public Class Rename
             Me.Scale(New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480, System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480))
             ' Scale moves and resizes controls but leaves fonts alone. This factor, taken from the
             ' resulting size, is applied to the fonts below.
-            scalePercent = Me.Height / 460
+            scaleFactor = Me.Height / 460
         Else
             Me.Scale(New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640, System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640))
-            scalePercent = Me.Width / 620
+            scaleFactor = Me.Width / 620
         End If
         ' Centres the form using the working area's size.
         Me.Left = CInt((System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2)
@@ -72,9 +72,9 @@ Public Class Rename
         Me.Opacity = tfbSettings.GetIntegerSetting("renamePageOpacity", 100) / 100
 
         ' Sizes are rounded to whole points. For example, 15.75 * 2.25 = 35.4 becomes 35.
-        scaledFont = New System.Drawing.Font(small.FontFamily, CInt(small.SizeInPoints * scalePercent), small.Style)
+        scaledFont = New System.Drawing.Font(small.FontFamily, CInt(small.SizeInPoints * scaleFactor), small.Style)
         txtDataEntry.Font = scaledFont
-        scaledFont = New Font(large.FontFamily, CInt(large.SizeInPoints * scalePercent), large.Style)
+        scaledFont = New Font(large.FontFamily, CInt(large.SizeInPoints * scaleFactor), large.Style)
         lab1.Font = scaledFont
         lab2.Font = scaledFont
         lab3.Font = scaledFont
@@ -86,7 +86,7 @@ Public Class Rename
         lab9.Font = scaledFont
         lab0.Font = scaledFont
 
-        scaledFont = New Font(verylarge.FontFamily, CInt(verylarge.SizeInPoints * scalePercent), verylarge.Style)
+        scaledFont = New Font(verylarge.FontFamily, CInt(verylarge.SizeInPoints * scaleFactor), verylarge.Style)
         lab1T.Font = scaledFont
         lab2T.Font = scaledFont
         lab3T.Font = scaledFont
@@ -98,7 +98,7 @@ Public Class Rename
         lab9T.Font = scaledFont
         lab0T.Font = scaledFont
 
-        scaledFont = New Font(medium.FontFamily, CInt(medium.SizeInPoints * scalePercent), medium.Style)
+        scaledFont = New Font(medium.FontFamily, CInt(medium.SizeInPoints * scaleFactor), medium.Style)
         btnRed.Font = scaledFont
         btnGreen.Font = scaledFont
 
