@@ -83,7 +83,7 @@ Public Class SelectAction
 
             Dim keyCodeName, actionToTake As String
 
-            keyCodeName = CType(e.KeyCode, System.Windows.Forms.Keys).ToString
+            keyCodeName = e.KeyCode.ToString
             If keyCodeName = "Back" Then
                 keyCodeName = "Backspace"
             ElseIf keyCodeName = "D8" AndAlso e.Shift() Then
