@@ -172,7 +172,7 @@ Public Class Rename
                 My.Computer.Keyboard.SendKeys("{BACKSPACE}")
             End If
         ElseIf e.KeyCode = Keys.F1 Then
-            ShowHelp(("newAddressHelp"))
+            ShowHelp("newAddressHelp")
             ' The remote is initialised again after help, as it is at load.
             MceRemote.Initialize(Me.Handle, 0)
         ElseIf e.KeyCode.ToString >= "D0" AndAlso e.KeyCode.ToString <= "D9" Then
@@ -224,7 +224,7 @@ Public Class Rename
     Private Sub MceRemote_ButtonPressed(ByVal actionToTake As String) Handles MceRemote.ButtonPressed
         Select Case actionToTake
             Case "Help"
-                ShowHelp(("newAddressHelp"))
+                ShowHelp("newAddressHelp")
                 MceRemote.Initialize(Me.Handle, 0)
             Case "PageUp"
                 RegisterUp()
