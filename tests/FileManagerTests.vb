@@ -157,7 +157,7 @@ Public Class FileManagerTests
         ' A name typed on the number keys: 2 opens a cycle, the one-character key 1 types at each press
         WithDialog(Of Rename)(Sub() form.btnBlue.PerformClick(), Sub(r)
                                                                      For Each key As Keys In {Keys.D2, Keys.D1, Keys.D1}
-                                                                         CallMember(r, "NewAddress_KeyDown", r, New KeyEventArgs(key))
+                                                                         CallMember(r, "Rename_KeyDown", r, New KeyEventArgs(key))
                                                                      Next
                                                                      r.btnGreen.PerformClick()
                                                                  End Sub)
