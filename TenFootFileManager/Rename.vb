@@ -36,8 +36,8 @@ Public Class Rename
         End Set
     End Property
 
-    Private Sub NewAddress_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim scalePercent As Double
+    Private Sub Rename_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim scaleFactor As Double
         Dim small As Font, large As Font, verylarge As Font, medium As Font
         Dim scaledFont As Font
         small = txtDataEntry.Font
@@ -54,16 +54,16 @@ Public Class Rename
         ' The working area's width is compared with 640 and its height with 480, and the smaller
         ' ratio is used so the whole form fits. For a 1920x1080 area, the ratios are 3 and 2.25,
         ' so the form scales by 2.25.
-        Dim scaleVertical As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640)
-        Dim scaleHorizontal As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480)
-        If scaleVertical > scaleHorizontal Then
+        Dim scaleHorizontal As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640)
+        Dim scaleVertical As Single = CSng(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480)
+        If scaleHorizontal > scaleVertical Then
             Me.Scale(New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480, System.Windows.Forms.Screen.GetWorkingArea(Me).Height / 480))
             ' Scale moves and resizes controls but leaves fonts alone. This factor, taken from the
             ' resulting size, is applied to the fonts below.
-            scalePercent = Me.Height / 460
+            scaleFactor = Me.Height / 460
         Else
             Me.Scale(New SizeF(System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640, System.Windows.Forms.Screen.GetWorkingArea(Me).Width / 640))
-            scalePercent = Me.Width / 620
+            scaleFactor = Me.Width / 620
         End If
         ' Centres the form using the working area's size.
         Me.Left = CInt((System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2)
@@ -72,9 +72,9 @@ Public Class Rename
         Me.Opacity = tfbSettings.GetIntegerSetting("renamePageOpacity", 100) / 100
 
         ' Sizes are rounded to whole points. For example, 15.75 * 2.25 = 35.4 becomes 35.
-        scaledFont = New System.Drawing.Font(small.FontFamily, CInt(small.SizeInPoints * scalePercent), small.Style)
+        scaledFont = New System.Drawing.Font(small.FontFamily, CInt(small.SizeInPoints * scaleFactor), small.Style)
         txtDataEntry.Font = scaledFont
-        scaledFont = New Font(large.FontFamily, CInt(large.SizeInPoints * scalePercent), large.Style)
+        scaledFont = New Font(large.FontFamily, CInt(large.SizeInPoints * scaleFactor), large.Style)
         lab1.Font = scaledFont
         lab2.Font = scaledFont
         lab3.Font = scaledFont
@@ -86,7 +86,7 @@ Public Class Rename
         lab9.Font = scaledFont
         lab0.Font = scaledFont
 
-        scaledFont = New Font(verylarge.FontFamily, CInt(verylarge.SizeInPoints * scalePercent), verylarge.Style)
+        scaledFont = New Font(verylarge.FontFamily, CInt(verylarge.SizeInPoints * scaleFactor), verylarge.Style)
         lab1T.Font = scaledFont
         lab2T.Font = scaledFont
         lab3T.Font = scaledFont
@@ -98,7 +98,7 @@ Public Class Rename
         lab9T.Font = scaledFont
         lab0T.Font = scaledFont
 
-        scaledFont = New Font(medium.FontFamily, CInt(medium.SizeInPoints * scalePercent), medium.Style)
+        scaledFont = New Font(medium.FontFamily, CInt(medium.SizeInPoints * scaleFactor), medium.Style)
         btnRed.Font = scaledFont
         btnGreen.Font = scaledFont
 
@@ -111,7 +111,7 @@ Public Class Rename
         txtDataEntry.SelectionStart = mFileName.Length
     End Sub
 
-    Private Sub NewAddress_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
+    Private Sub Rename_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
         Handles Me.KeyDown, btnGreen.KeyDown, btnRed.KeyDown, txtDataEntry.KeyDown
 
         ' A modifier pressed alone is ignored, so combinations such as Shift+8 arrive with the
@@ -172,7 +172,7 @@ Public Class Rename
                 My.Computer.Keyboard.SendKeys("{BACKSPACE}")
             End If
         ElseIf e.KeyCode = Keys.F1 Then
-            ShowHelp(("newAddressHelp"))
+            ShowHelp("newAddressHelp")
             ' The remote is initialised again after help, as it is at load.
             MceRemote.Initialize(Me.Handle, 0)
         ElseIf e.KeyCode.ToString >= "D0" AndAlso e.KeyCode.ToString <= "D9" Then
@@ -207,7 +207,7 @@ Public Class Rename
     End Sub
 
     'Handled in rename box too
-    Private Sub NewAddress_Keypress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress, txtDataEntry.KeyPress
+    Private Sub Rename_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress, txtDataEntry.KeyPress
         ' Digits never reach the text box directly. They enter only through ProcessNumber.
         If e.KeyChar.ToString >= "0" AndAlso e.KeyChar.ToString <= "9" Then
             e.Handled = True
@@ -224,7 +224,7 @@ Public Class Rename
     Private Sub MceRemote_ButtonPressed(ByVal actionToTake As String) Handles MceRemote.ButtonPressed
         Select Case actionToTake
             Case "Help"
-                ShowHelp(("newAddressHelp"))
+                ShowHelp("newAddressHelp")
                 MceRemote.Initialize(Me.Handle, 0)
             Case "PageUp"
                 RegisterUp()
