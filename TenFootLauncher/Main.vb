@@ -449,15 +449,15 @@ Public Class Main
 
         ElseIf listActions.SelectedIndex >= numberOfOptions + 1 Then
             'This option is the help option
-            Dim hFrm As Help
+            Dim helpForm As Help
             Dim myHelp As String = tfbSettings.GetStringSetting("launcherHelp", "")
             If myHelp = "" Then
                 'suppress option
                 Exit Sub
             Else
-                hFrm = New Help
+                helpForm = New Help
                 showingHelp = True
-                With hFrm
+                With helpForm
                     .HelpText = myHelp
                     .ShowDialog()
                     .Dispose()
