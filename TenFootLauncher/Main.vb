@@ -876,8 +876,8 @@ Public Class Main
             logFileName = logFileName & "\TFLError.log"
             ' FileMode.Append creates TFLError.log if it does not exist and adds to the end if it
             ' does.
-            Dim fes As New FileStream(logFileName, FileMode.Append)
-            Dim wHandle As New StreamWriter(fes, Encoding.ASCII)
+            Dim logStream As New FileStream(logFileName, FileMode.Append)
+            Dim wHandle As New StreamWriter(logStream, Encoding.ASCII)
 
             wHandle.WriteLine("=========================================================================================")
             wHandle.WriteLine("Please send this file to help@support.example")
