@@ -649,7 +649,7 @@ Public Class Main
 
 #Region "Hot button double-press expiry timer"
 
-    Private Sub timeDoubleClick_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerDoubleClick.Tick
+    Private Sub timerDoubleClick_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerDoubleClick.Tick
         lastKey = ""
         timerDoubleClick.Enabled = False
     End Sub
