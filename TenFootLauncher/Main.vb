@@ -752,7 +752,7 @@ Public Class Main
         If minimiseList Is Nothing Then
             'No settings file entry - do nothing
         Else
-            For Each windowToKill As String In minimiseList
+            For Each windowToMinimise As String In minimiseList
                 'Find the window handle
                 Dim Hwnd As IntPtr
                 Hwnd = IntPtr.Zero
@@ -760,11 +760,11 @@ Public Class Main
                 If MinimiseByClass Then
                     ' FindWindow returns only the first matching window, so each entry minimises
                     ' at most one window.
-                    Hwnd = FindWindow(windowToKill, Nothing)
-                    LogAction("Find window: '" & windowToKill & "' by class, result is: " & Hwnd.ToString)
+                    Hwnd = FindWindow(windowToMinimise, Nothing)
+                    LogAction("Find window: '" & windowToMinimise & "' by class, result is: " & Hwnd.ToString)
                 Else
-                    Hwnd = FindWindow(Nothing, windowToKill)
-                    LogAction("Find window: '" & windowToKill & "' by name, result is: " & Hwnd.ToString)
+                    Hwnd = FindWindow(Nothing, windowToMinimise)
+                    LogAction("Find window: '" & windowToMinimise & "' by name, result is: " & Hwnd.ToString)
                 End If
 
                 If Not Hwnd = IntPtr.Zero Then
