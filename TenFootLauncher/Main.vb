@@ -38,8 +38,8 @@ Public Class Main
     ''' </summary>
     Dim closingLauncher As Boolean = False
     Dim showingHelp As Boolean = False
-    Dim rememberScreenHeight As Integer = 0
-    Dim rememberScreenWidth As Integer = 0
+    Dim rememberFormHeight As Integer = 0
+    Dim rememberFormWidth As Integer = 0
     Dim hotButtonDelay As Integer = 0
 
     Private Sub Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -86,8 +86,8 @@ Public Class Main
         End If
         ' Main_Activated puts the form back to this scaled size whenever it comes back at any
         ' other size.
-        rememberScreenHeight = Me.Height
-        rememberScreenWidth = Me.Width
+        rememberFormHeight = Me.Height
+        rememberFormWidth = Me.Width
 
         Me.Left = (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
         Me.Top = (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
@@ -130,11 +130,11 @@ Public Class Main
             'Don't allow the user to restore the window size.
             'If the program was launched maximised, then reset it to
             'the windows size that the shell initially assigned to it
-            If Me.Height <> rememberScreenHeight Then
-                Me.Height = rememberScreenHeight
+            If Me.Height <> rememberFormHeight Then
+                Me.Height = rememberFormHeight
             End If
-            If Me.Width <> rememberScreenWidth Then
-                Me.Width = rememberScreenWidth
+            If Me.Width <> rememberFormWidth Then
+                Me.Width = rememberFormWidth
             End If
         End If
 
