@@ -611,8 +611,7 @@ Public Class Main
         ' The font follows the current form width, not the screen. A 1440 pixel wide form gives a
         ' ratio of 2.25, so 15.75 point text becomes 35.4375 point; CSng keeps the fraction here.
         Dim ratio As Double = Me.Width / 640
-        Dim fnt As Font = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * ratio), initialStatusLabelFont.Style)
-        labStatus.Font = fnt
+        labStatus.Font = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * ratio), initialStatusLabelFont.Style)
 
         'alter label width to fit window width (max) and allow text
         'size to determine number of lines in label
