@@ -63,7 +63,7 @@ Public Class Main
             sock.Connect(Me.addressToTest, Me.portToTest)
         Catch ex As Exception
             sock.Close()
-            Return "Failed: " & ex.Message.ToString
+            Return "Failed: " & ex.Message
         End Try
         ' Reached only when Connect succeeded.
         sock.Disconnect(False)
