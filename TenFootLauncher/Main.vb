@@ -38,8 +38,8 @@ Public Class Main
     ''' </summary>
     Dim closingLauncher As Boolean = False
     Dim showingHelp As Boolean = False
-    Dim rememberScreenHeight As Integer = 0
-    Dim rememberScreenWidth As Integer = 0
+    Dim rememberFormHeight As Integer = 0
+    Dim rememberFormWidth As Integer = 0
     Dim hotButtonDelay As Integer = 0
 
     Private Sub Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -86,8 +86,8 @@ Public Class Main
         End If
         ' Main_Activated puts the form back to this scaled size whenever it comes back at any
         ' other size.
-        rememberScreenHeight = Me.Height
-        rememberScreenWidth = Me.Width
+        rememberFormHeight = Me.Height
+        rememberFormWidth = Me.Width
 
         Me.Left = (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
         Me.Top = (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
@@ -130,11 +130,11 @@ Public Class Main
             'Don't allow the user to restore the window size.
             'If the program was launched maximised, then reset it to
             'the windows size that the shell initially assigned to it
-            If Me.Height <> rememberScreenHeight Then
-                Me.Height = rememberScreenHeight
+            If Me.Height <> rememberFormHeight Then
+                Me.Height = rememberFormHeight
             End If
-            If Me.Width <> rememberScreenWidth Then
-                Me.Width = rememberScreenWidth
+            If Me.Width <> rememberFormWidth Then
+                Me.Width = rememberFormWidth
             End If
         End If
 
@@ -449,15 +449,15 @@ Public Class Main
 
         ElseIf listActions.SelectedIndex >= numberOfOptions + 1 Then
             'This option is the help option
-            Dim hFrm As Help
+            Dim helpForm As Help
             Dim myHelp As String = tfbSettings.GetStringSetting("launcherHelp", "")
             If myHelp = "" Then
                 'suppress option
                 Exit Sub
             Else
-                hFrm = New Help
+                helpForm = New Help
                 showingHelp = True
-                With hFrm
+                With helpForm
                     .HelpText = myHelp
                     .ShowDialog()
                     .Dispose()
@@ -611,8 +611,7 @@ Public Class Main
         ' The font follows the current form width, not the screen. A 1440 pixel wide form gives a
         ' ratio of 2.25, so 15.75 point text becomes 35.4375 point; CSng keeps the fraction here.
         Dim ratio As Double = Me.Width / 640
-        Dim fnt As Font = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * ratio), initialStatusLabelFont.Style)
-        labStatus.Font = fnt
+        labStatus.Font = New Font(initialStatusLabelFont.FontFamily, CSng(initialStatusLabelFont.Size * ratio), initialStatusLabelFont.Style)
 
         'alter label width to fit window width (max) and allow text
         'size to determine number of lines in label
@@ -649,7 +648,7 @@ Public Class Main
 
 #Region "Hot button double-press expiry timer"
 
-    Private Sub timeDoubleClick_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerDoubleClick.Tick
+    Private Sub timerDoubleClick_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerDoubleClick.Tick
         lastKey = ""
         timerDoubleClick.Enabled = False
     End Sub
@@ -752,7 +751,7 @@ Public Class Main
         If minimiseList Is Nothing Then
             'No settings file entry - do nothing
         Else
-            For Each windowToKill As String In minimiseList
+            For Each windowToMinimise As String In minimiseList
                 'Find the window handle
                 Dim Hwnd As IntPtr
                 Hwnd = IntPtr.Zero
@@ -760,11 +759,11 @@ Public Class Main
                 If MinimiseByClass Then
                     ' FindWindow returns only the first matching window, so each entry minimises
                     ' at most one window.
-                    Hwnd = FindWindow(windowToKill, Nothing)
-                    LogAction("Find window: '" & windowToKill & "' by class, result is: " & Hwnd.ToString)
+                    Hwnd = FindWindow(windowToMinimise, Nothing)
+                    LogAction("Find window: '" & windowToMinimise & "' by class, result is: " & Hwnd.ToString)
                 Else
-                    Hwnd = FindWindow(Nothing, windowToKill)
-                    LogAction("Find window: '" & windowToKill & "' by name, result is: " & Hwnd.ToString)
+                    Hwnd = FindWindow(Nothing, windowToMinimise)
+                    LogAction("Find window: '" & windowToMinimise & "' by name, result is: " & Hwnd.ToString)
                 End If
 
                 If Not Hwnd = IntPtr.Zero Then
@@ -876,8 +875,8 @@ Public Class Main
             logFileName = logFileName & "\TFLError.log"
             ' FileMode.Append creates TFLError.log if it does not exist and adds to the end if it
             ' does.
-            Dim fes As New FileStream(logFileName, FileMode.Append)
-            Dim wHandle As New StreamWriter(fes, Encoding.ASCII)
+            Dim logStream As New FileStream(logFileName, FileMode.Append)
+            Dim wHandle As New StreamWriter(logStream, Encoding.ASCII)
 
             wHandle.WriteLine("=========================================================================================")
             wHandle.WriteLine("Please send this file to help@support.example")
