@@ -359,16 +359,16 @@ Public Class Main
     Public Sub SortWindows()
         Dim h As Window
 
-        Dim sorted As Boolean = True
+        Dim swapped As Boolean = True
 
-        While sorted
-            sorted = False
+        While swapped
+            swapped = False
 
             ' Loops until a full pass makes no swap. With a single window the upper bound is 0 and
             ' the pass does nothing.
             For i As Integer = 0 To windows.GetUpperBound(0) - 1
                 If String.Compare(windows(i).WindowTitle, windows(i + 1).WindowTitle) > 0 Then
-                    sorted = True
+                    swapped = True
                     h = windows(i + 1)
                     windows(i + 1) = windows(i)
                     windows(i) = h
