@@ -308,14 +308,14 @@ Public Class Main
     Public Sub BuildWindowsList()
         numberOfWindows = 0
         listWindows.Items.Clear()
-        Dim CallBackDelegate As New EnumWinProcDelegate(AddressOf EnumWindowsDelegate)
+        Dim CallBackDelegate As New EnumWinProcDelegate(AddressOf EnumWindowsProc)
         Dim result As Boolean
         ' EnumWindows calls back on this thread before returning, so the list is complete when the
         ' timestamp is taken.
         result = EnumWindows(CallBackDelegate, Nothing)
         timeOfLastScreenBuild = Now()
     End Sub
-    Private Function EnumWindowsDelegate(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
+    Private Function EnumWindowsProc(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
 
         If IsWindowVisible(hWnd) Then
             Dim length As Int32 = GetWindowTextLength(hWnd)
