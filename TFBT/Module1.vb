@@ -25,14 +25,14 @@ Module Module1
         ' treated as a torrent path.
         If Command.Trim = "" Then
             'no file provided to add as a download - we are installing the handler if required.
-            Dim actionTaker As Boolean = False
+            Dim changesAgreed As Boolean = False
             Dim myKey As RegistryKey
             Try
                 myKey = Registry.ClassesRoot.OpenSubKey(".torrent", True)
                 ' Each step checks and then writes, and a refusal exits at once, so earlier writes
                 ' stay in place. A rerun resumes, because values that already match never prompt.
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey(".torrent")
                     Else
                         Application.Exit()
@@ -42,7 +42,7 @@ Module Module1
                 ' A missing default value and a different one are both rewritten. This value must
                 ' match the name of the TenFootBitTorrent key set up below.
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> "TenFootBitTorrent" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", "TenFootBitTorrent")
                     Else
                         Application.Exit()
@@ -52,7 +52,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey(".torrent\\shell\\open\\command", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey(".torrent\\shell\\open\\command")
                     Else
                         Application.Exit()
@@ -62,7 +62,7 @@ Module Module1
                 ' The shell replaces %1 with the opened file's path, which then arrives here as
                 ' the command line.
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> Application.StartupPath & "\TFBT.exe %1" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", Application.StartupPath & "\TFBT.exe %1")
                     Else
                         Application.Exit()
@@ -72,7 +72,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey(".torrent\\DefaultIcon", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey(".torrent\\DefaultIcon")
                     Else
                         Application.Exit()
@@ -80,7 +80,7 @@ Module Module1
                     End If
                 End If
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> Application.StartupPath & "\TFBT.exe" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", Application.StartupPath & "\TFBT.exe")
                     Else
                         Application.Exit()
@@ -90,7 +90,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey("TenFootBitTorrent", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey("TenFootBitTorrent")
                     Else
                         Application.Exit()
@@ -98,7 +98,7 @@ Module Module1
                     End If
                 End If
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> "BitTorrent" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", "BitTorrent")
                     Else
                         Application.Exit()
@@ -108,7 +108,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey("TenFootBitTorrent\\shell\\open\\command", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey("TenFootBitTorrent\\shell\\open\\command")
                     Else
                         Application.Exit()
@@ -116,7 +116,7 @@ Module Module1
                     End If
                 End If
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> Application.StartupPath & "\TFBT.exe %1" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", Application.StartupPath & "\TFBT.exe %1")
                     Else
                         Application.Exit()
@@ -126,7 +126,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey("TenFootBitTorrent\\DefaultIcon", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey("TenFootBitTorrent\\DefaultIcon")
                     Else
                         Application.Exit()
@@ -134,7 +134,7 @@ Module Module1
                     End If
                 End If
                 If (myKey.GetValue("") Is Nothing) OrElse CStr(myKey.GetValue("")) <> Application.StartupPath & "\TFBT.exe" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("", Application.StartupPath & "\TFBT.exe")
                     Else
                         Application.Exit()
@@ -144,7 +144,7 @@ Module Module1
 
                 myKey = Registry.ClassesRoot.OpenSubKey("MIME\\Database\\Content Type\\x-bittorrent", True)
                 If myKey Is Nothing Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey = Registry.ClassesRoot.CreateSubKey("MIME\\Database\\Content Type\\x-bittorrent")
                     Else
                         Application.Exit()
@@ -152,7 +152,7 @@ Module Module1
                     End If
                 End If
                 If (myKey.GetValue("Extension") Is Nothing) OrElse CStr(myKey.GetValue("Extension")) <> ".torrent" Then
-                    If CheckChange(actionTaker) Then
+                    If CheckChange(changesAgreed) Then
                         myKey.SetValue("Extension", ".torrent")
                     Else
                         Application.Exit()
@@ -168,8 +168,8 @@ Module Module1
                 Application.Exit()
                 Exit Sub
             End Try
-            ' actionTaker is True only if the user agreed to at least one change.
-            If actionTaker Then
+            ' changesAgreed is True only if the user agreed to at least one change.
+            If changesAgreed Then
                 MessageBox.Show(RegionaliseText("TFBT7", "The Ten Foot BitTorrent handler has been installed successfully."), RegionaliseText("TFBT3", "Registry setup"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 MessageBox.Show(RegionaliseText("TFBT8", "The Ten Foot BitTorrent handler was already installed correctly.  No change needed."), RegionaliseText("TFBT3", "Registry setup"), MessageBoxButtons.OK, MessageBoxIcon.Information)
