@@ -308,14 +308,14 @@ Public Class Main
     Public Sub BuildWindowsList()
         numberOfWindows = 0
         listWindows.Items.Clear()
-        Dim CallBackDelegate As New EnumWinProcDelegate(AddressOf EnumWindowsDelegate)
+        Dim CallBackDelegate As New EnumWinProcDelegate(AddressOf EnumWindowsProc)
         Dim result As Boolean
         ' EnumWindows calls back on this thread before returning, so the list is complete when the
         ' timestamp is taken.
         result = EnumWindows(CallBackDelegate, Nothing)
         timeOfLastScreenBuild = Now()
     End Sub
-    Private Function EnumWindowsDelegate(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
+    Private Function EnumWindowsProc(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
 
         If IsWindowVisible(hWnd) Then
             Dim length As Int32 = GetWindowTextLength(hWnd)
@@ -359,16 +359,16 @@ Public Class Main
     Public Sub SortWindows()
         Dim h As Window
 
-        Dim sorted As Boolean = True
+        Dim swapped As Boolean = True
 
-        While sorted
-            sorted = False
+        While swapped
+            swapped = False
 
             ' Loops until a full pass makes no swap. With a single window the upper bound is 0 and
             ' the pass does nothing.
             For i As Integer = 0 To windows.GetUpperBound(0) - 1
                 If String.Compare(windows(i).WindowTitle, windows(i + 1).WindowTitle) > 0 Then
-                    sorted = True
+                    swapped = True
                     h = windows(i + 1)
                     windows(i + 1) = windows(i)
                     windows(i) = h
