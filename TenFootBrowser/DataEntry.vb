@@ -128,7 +128,7 @@ Public Class DataEntry
         txtDataEntry.Text = mInitialValue
     End Sub
 
-    Private Sub DatEntry_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnRed.KeyDown, btnGreen.KeyDown, btnYellow.KeyDown, btnBlue.KeyDown, txtDataEntry.KeyDown
+    Private Sub DataEntry_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnRed.KeyDown, btnGreen.KeyDown, btnYellow.KeyDown, btnBlue.KeyDown, txtDataEntry.KeyDown
         ' Modifier keys alone are ignored, so Shift+8 arrives here as D8 with e.Shift set.
         If e.KeyCode = Keys.ShiftKey Then Exit Sub
         If e.KeyCode = Keys.Menu Then Exit Sub

@@ -47,14 +47,14 @@ Public Class RemoteMouse
 
 #Region "Code To Direct The Mouse Cursor"
 
-    Private Sub CursorArrows_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pictureArrows.Click, Me.Click
+    Private Sub RemoteMouse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pictureArrows.Click, Me.Click
         ' A mouse click on the form or picture records the position but leaves ButtonClicked
         ' unchanged.
         UpdateMousePosition()
         Me.Close()
     End Sub
 
-    Private Sub CursorArrows_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub RemoteMouse_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' User can move around and/or select form with arrow keys/enter
         Select Case e.KeyCode
             Case Keys.Up
@@ -123,7 +123,7 @@ Public Class RemoteMouse
         Me.Close()
     End Sub
 
-    Private Sub CursorArrows_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub RemoteMouse_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Get maximum distance we can move the mouse cursor at a time
         pointsToMove = tfbSettings.GetIntegerSetting("remoteMousePointsToMove", 5)
         ' Position where we want the highlight

@@ -13,7 +13,7 @@ Public Class TrimFavourites
     ''' </summary>
     Private lastKeyWasGreen As Boolean = False
 
-    Private Sub UseFragment_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub TrimFavourites_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim ratio As Double
 
         timeToShow = tfbSettings.GetIntegerSetting("timeToShowStatus", 1500)
@@ -61,7 +61,7 @@ Public Class TrimFavourites
         MceRemote.Initialize(Me.Handle, 0)
     End Sub
 
-    Private Sub ListFragments_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, listFavourites.KeyDown, btnRed.KeyDown, btnGreen.KeyDown
+    Private Sub ListFavourites_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, listFavourites.KeyDown, btnRed.KeyDown, btnGreen.KeyDown
         Dim keyStr As String
         Dim actionToTake As String
 

@@ -4,7 +4,7 @@ Public Class TrimURLHistory
     Dim timeToShow, statusMargin As Integer
     Dim lastKeyWasGreen As Boolean = False
     Dim lastKeyWasYellow As Boolean = False
-    Private Sub DataEntry_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub TrimURLHistory_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim defaultSize As Double
         Dim newSize As Integer
         Dim f As Font

@@ -11,7 +11,7 @@ Public Class URLHistory
     Dim checkForDuplicateKeys As Boolean = True
     Dim timeIntervalToSuppressDuplicates As Integer = 10
 
-    Private Sub UseFragment_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub URLHistory_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Get control font so we can change it dynamically later
         Dim currentFont As Font = btnRed.Font
@@ -76,7 +76,7 @@ Public Class URLHistory
 
     End Sub
 
-    Private Sub ListFragments_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnRed.KeyDown, btnGreen.KeyDown, btnYellow.KeyDown, btnBlue.KeyDown
+    Private Sub URLHistory_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnRed.KeyDown, btnGreen.KeyDown, btnYellow.KeyDown, btnBlue.KeyDown
 
         ' Get key code
 

@@ -372,11 +372,11 @@ Public Class BrowserTests
             Visit(browser, "form")
             WithDialog(Of DataEntry)(Sub() FromMenu(browser, Sub(menu) menu.btnYellow1.PerformClick()), Sub(entry)
                                                                                                             ' 2 twice gives b, the remote's yellow a new line (ending the key's cycle), 2 an a
-                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
-                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
+                                                                                                            Press(entry, "DataEntry_KeyDown", Keys.D2)
+                                                                                                            Press(entry, "DataEntry_KeyDown", Keys.D2)
                                                                                                             CallMember(entry, "MceRemote_ButtonPressed", "YellowButton")
-                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.D2)
-                                                                                                            Press(entry, "DatEntry_KeyDown", Keys.Enter)
+                                                                                                            Press(entry, "DataEntry_KeyDown", Keys.D2)
+                                                                                                            Press(entry, "DataEntry_KeyDown", Keys.Enter)
                                                                                                         End Sub)
             ' The page's field that has the focus takes the text
             Assert.Equal("b" & vbCrLf & "a", browser.browserMain.Document.ActiveElement.GetAttribute("value"))
@@ -454,7 +454,7 @@ Public Class BrowserTests
             Cursor.Position = New Point(300, 300)
             WithDialog(Of RemoteMouse)(Sub() FromMenu(browser, Sub(menu) menu.btnGreen1.PerformClick()), Sub(mouse)
                                                                                                              For Each key As Keys In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
-                                                                                                                 Press(mouse, "CursorArrows_KeyDown", key)
+                                                                                                                 Press(mouse, "RemoteMouse_KeyDown", key)
                                                                                                              Next
                                                                                                          End Sub)
             Assert.True(PumpUntil(Function() clicks.Count = 1))
