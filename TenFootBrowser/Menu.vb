@@ -345,23 +345,23 @@ keyDownFromSettings:
         ' Make "home page" the default
         tfbSettings.Undefault("homePage")
         ' If no homepage specified in user settings, set them up a template
-        Dim urll As TenFootClasses.URLListEntry() = tfbSettings.GetUserURLList("homePage")
+        Dim homePage As TenFootClasses.URLListEntry() = tfbSettings.GetUserURLList("homePage")
         ' With no home page in the user settings, an empty site with url and title is added. The
         ' user document must already have a homePage element under its root.
-        If urll Is Nothing Then
-            Dim tempUserDoc As XmlDocument = tfbSettings.UserDocument
-            Dim newEl As XmlElement
-            Dim urlNd, titleNd As XmlNode
-            Dim newSiteEl As XmlElement
-            newEl = tempUserDoc.CreateElement("site")
-            urlNd = tempUserDoc.CreateElement("url")
-            titleNd = tempUserDoc.CreateElement("title")
-            newSiteEl = tempUserDoc.DocumentElement
-            newSiteEl.SelectSingleNode("homePage").AppendChild(newEl)
-            newSiteEl.SelectSingleNode("homePage/site").AppendChild(urlNd)
-            newSiteEl.SelectSingleNode("homePage/site").AppendChild(titleNd)
-            newSiteEl = Nothing
-            tempUserDoc = Nothing
+        If homePage Is Nothing Then
+            Dim userDoc As XmlDocument = tfbSettings.UserDocument
+            Dim siteEl As XmlElement
+            Dim urlNode, titleNode As XmlNode
+            Dim rootEl As XmlElement
+            siteEl = userDoc.CreateElement("site")
+            urlNode = userDoc.CreateElement("url")
+            titleNode = userDoc.CreateElement("title")
+            rootEl = userDoc.DocumentElement
+            rootEl.SelectSingleNode("homePage").AppendChild(siteEl)
+            rootEl.SelectSingleNode("homePage/site").AppendChild(urlNode)
+            rootEl.SelectSingleNode("homePage/site").AppendChild(titleNode)
+            rootEl = Nothing
+            userDoc = Nothing
         End If
         With tfbSettings
             ' Only the first site under homePage is overwritten.
