@@ -168,7 +168,7 @@ Public Class Menu
         ' through to them.
         actionToTake = tfbSettings.LookupValue("actionToTake", buttonName)
         If actionToTake = "" Then
-            GoTo keyDownFromSettings
+            GoTo builtInKeys
         End If
         ' "Send" followed by keystrokes, e.g. "Send{TAB}" sends "{TAB}". A bare "Send" has length
         ' 4 and goes to the remote handler instead.
@@ -180,7 +180,7 @@ Public Class Menu
         End If
         e.SuppressKeyPress = True
         Exit Sub
-keyDownFromSettings:
+builtInKeys:
         Select Case e.KeyCode
             Case Keys.Up
                 Me.RowUp()
@@ -311,8 +311,8 @@ keyDownFromSettings:
      btnRed3.GotFocus, btnRed4.GotFocus
         ' Strips "btnRed" (6 characters) to leave the row digit, e.g. "btnRed3" gives "3". The
         ' blue, green and yellow handlers strip 7, 8 and 9.
-        highlightrow(CType(sender, Button).Name.Substring(6))
-        ' Runs after highlightrow, so the focused button ends white rather than its row colour.
+        HighlightRow(CType(sender, Button).Name.Substring(6))
+        ' Runs after HighlightRow, so the focused button ends white rather than its row colour.
         sender.ForeColor = Color.Red
         sender.BackColor = Color.White
     End Sub
@@ -373,7 +373,7 @@ keyDownFromSettings:
         Me.Close()
     End Sub
     Private Sub btnBlue_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBlue3.GotFocus, btnBlue2.GotFocus, btnBlue1.GotFocus
-        highlightrow(CType(sender, Button).Name.Substring(7))
+        HighlightRow(CType(sender, Button).Name.Substring(7))
         sender.ForeColor = Color.Blue
         sender.BackColor = Color.White
     End Sub
@@ -409,7 +409,7 @@ keyDownFromSettings:
     End Sub
     Private Sub btnGreen_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGreen1.GotFocus, btnGreen2.GotFocus, _
      btnGreen3.GotFocus, btnGreen4.GotFocus
-        highlightrow(CType(sender, Button).Name.Substring(8))
+        HighlightRow(CType(sender, Button).Name.Substring(8))
         sender.ForeColor = Color.Green
         sender.BackColor = Color.White
     End Sub
@@ -448,7 +448,7 @@ keyDownFromSettings:
     End Sub
     Private Sub btnYellow_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnYellow1.GotFocus, btnYellow2.GotFocus, _
      btnYellow3.GotFocus, btnYellow4.GotFocus
-        highlightrow(CType(sender, Button).Name.Substring(9))
+        HighlightRow(CType(sender, Button).Name.Substring(9))
         sender.ForeColor = Color.Black
         sender.BackColor = Color.White
     End Sub
@@ -464,7 +464,7 @@ keyDownFromSettings:
     End Sub
     Private Sub btnGrey_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGrey.GotFocus
         ' The grey button occupies row 4.
-        highlightrow("4")
+        HighlightRow("4")
         sender.ForeColor = Color.Black
         sender.BackColor = Color.White
     End Sub
@@ -475,7 +475,7 @@ keyDownFromSettings:
 
     ' Subs for navigating the menu
 
-    Public Sub highlightrow(ByVal rowNumber As String)
+    Public Sub HighlightRow(ByVal rowNumber As String)
         ' Make all other rows pale
         If rowNumber = currentRow Then
             Exit Sub
