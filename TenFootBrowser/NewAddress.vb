@@ -34,10 +34,10 @@ Public Class NewAddress
 
     Private Sub NewAddress_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim runTimeSize As Drawing.SizeF
-        Dim fnt As System.Drawing.Font = CType(Me.txtDataEntry.Font, System.Drawing.Font)
-        Dim fnt2 As System.Drawing.Font = CType(Me.lab1.Font, System.Drawing.Font)
-        Dim fnt3 As System.Drawing.Font = CType(Me.lab1T.Font, System.Drawing.Font)
-        Dim fnt4 As System.Drawing.Font = CType(Me.btnRed.Font, System.Drawing.Font)
+        Dim fnt As System.Drawing.Font = Me.txtDataEntry.Font
+        Dim keyFont As System.Drawing.Font = Me.lab1.Font
+        Dim labelFont As System.Drawing.Font = Me.lab1T.Font
+        Dim buttonFont As System.Drawing.Font = Me.btnRed.Font
         Dim scaleFactor As Double
 
         RegionaliseButton(btnRed, "newAddressRed")
@@ -84,7 +84,7 @@ Public Class NewAddress
         ' original fonts were captured before scaling.
         fnt = New System.Drawing.Font(fnt.FontFamily, CInt(fnt.SizeInPoints * scaleFactor), fnt.Style)
         Me.txtDataEntry.Font = fnt
-        fnt = New System.Drawing.Font(fnt2.FontFamily, CInt(fnt2.SizeInPoints * scaleFactor), fnt2.Style)
+        fnt = New System.Drawing.Font(keyFont.FontFamily, CInt(keyFont.SizeInPoints * scaleFactor), keyFont.Style)
         Me.lab1.Font = fnt
         Me.lab2.Font = fnt
         Me.lab3.Font = fnt
@@ -95,7 +95,7 @@ Public Class NewAddress
         Me.lab8.Font = fnt
         Me.lab9.Font = fnt
         Me.lab0.Font = fnt
-        fnt = New System.Drawing.Font(fnt3.FontFamily, CInt(fnt3.SizeInPoints * scaleFactor), fnt3.Style)
+        fnt = New System.Drawing.Font(labelFont.FontFamily, CInt(labelFont.SizeInPoints * scaleFactor), labelFont.Style)
         Me.lab1T.Font = fnt
         Me.lab2T.Font = fnt
         Me.lab3T.Font = fnt
@@ -106,7 +106,7 @@ Public Class NewAddress
         Me.lab8T.Font = fnt
         Me.lab9T.Font = fnt
         Me.lab0T.Font = fnt
-        fnt = New System.Drawing.Font(fnt4.FontFamily, CInt(fnt4.SizeInPoints * scaleFactor), fnt4.Style)
+        fnt = New System.Drawing.Font(buttonFont.FontFamily, CInt(buttonFont.SizeInPoints * scaleFactor), buttonFont.Style)
         Me.btnRed.Font = fnt
         Me.btnGreen.Font = fnt
         Me.btnYellow.Font = fnt
