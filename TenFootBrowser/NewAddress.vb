@@ -50,12 +50,12 @@ Public Class NewAddress
         End If
 
         ' Get the working area
-        Dim grid As Rectangle
-        grid = Screen.GetWorkingArea(Me)
+        Dim workingArea As Rectangle
+        workingArea = Screen.GetWorkingArea(Me)
         ' The smaller of the two ratios is used so the 640x480 design fits both ways. For example,
         ' a 1920x1080 working area gives 3.0 against 2.25, so everything scales by 2.25. The
         ' 620x460 form then becomes about 1395x1035 and is centred.
-        If CSng(grid.Width / 640) > CSng(Screen.GetWorkingArea(Me).Height / 480) Then
+        If CSng(workingArea.Width / 640) > CSng(Screen.GetWorkingArea(Me).Height / 480) Then
             ' Scale to the height of the screen, based on 640x480
             runTimeSize = New Drawing.SizeF( _
                 Screen.GetWorkingArea(Me).Height / 480, _
