@@ -317,7 +317,7 @@ Public Class NewAddress
         Dim initialPosition As Integer
 
         ' Show the child form
-        With UseFragment
+        With myChildForm
             .ShowDialog()
             ' Extract value from child form
             newText = .ReturnValue
