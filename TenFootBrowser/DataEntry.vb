@@ -321,17 +321,17 @@ Public Class DataEntry
 
         ' Inserts at the caret and leaves the caret after the inserted text. Any selected text is
         ' kept, not replaced.
-        Dim cp As Integer
-        cp = txtDataEntry.SelectionStart
-        If cp = txtDataEntry.Text.Length Then
+        Dim caretPosition As Integer
+        caretPosition = txtDataEntry.SelectionStart
+        If caretPosition = txtDataEntry.Text.Length Then
             txtDataEntry.Text &= newItem
             txtDataEntry.SelectionStart = txtDataEntry.Text.Length   'for consistency
-        ElseIf cp = 0 Then
+        ElseIf caretPosition = 0 Then
             txtDataEntry.Text = newItem & txtDataEntry.Text
             txtDataEntry.SelectionStart = newItem.Length
         Else
-            txtDataEntry.Text = txtDataEntry.Text.Substring(0, cp) & newItem & txtDataEntry.Text.Substring(cp)
-            txtDataEntry.SelectionStart = cp + newItem.Length
+            txtDataEntry.Text = txtDataEntry.Text.Substring(0, caretPosition) & newItem & txtDataEntry.Text.Substring(caretPosition)
+            txtDataEntry.SelectionStart = caretPosition + newItem.Length
         End If
     End Sub
 
@@ -361,18 +361,18 @@ Public Class DataEntry
     End Sub
 
     Private Sub btnYellow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnYellow.Click
-        Dim cp As Integer
-        cp = txtDataEntry.SelectionStart
-        If cp = txtDataEntry.Text.Length Then
+        Dim caretPosition As Integer
+        caretPosition = txtDataEntry.SelectionStart
+        If caretPosition = txtDataEntry.Text.Length Then
             txtDataEntry.Text &= vbCrLf
             txtDataEntry.SelectionStart = txtDataEntry.Text.Length
-        ElseIf cp = 0 Then
+        ElseIf caretPosition = 0 Then
             txtDataEntry.Text = vbCrLf & txtDataEntry.Text
             ' vbCrLf is two characters, so the caret moves by 2 and lands after the line break.
             txtDataEntry.SelectionStart = 2
         Else
-            txtDataEntry.Text = txtDataEntry.Text.Substring(0, cp) & vbCrLf & txtDataEntry.Text.Substring(cp)
-            txtDataEntry.SelectionStart = cp + 2
+            txtDataEntry.Text = txtDataEntry.Text.Substring(0, caretPosition) & vbCrLf & txtDataEntry.Text.Substring(caretPosition)
+            txtDataEntry.SelectionStart = caretPosition + 2
         End If
     End Sub
 
@@ -525,21 +525,21 @@ Public Class DataEntry
         ' The cycle ends first, so a following digit starts a new character instead of overwriting
         ' the * or #.
         ResetKeyCycle()
-        Dim cp As Integer
-        cp = txtDataEntry.SelectionStart
+        Dim caretPosition As Integer
+        caretPosition = txtDataEntry.SelectionStart
         If txtDataEntry.SelectionLength > 0 Then
-            txtDataEntry.Text = txtDataEntry.Text.Substring(0, cp) & txtDataEntry.Text.Substring(cp + txtDataEntry.SelectionLength)
-            txtDataEntry.SelectionStart = cp
+            txtDataEntry.Text = txtDataEntry.Text.Substring(0, caretPosition) & txtDataEntry.Text.Substring(caretPosition + txtDataEntry.SelectionLength)
+            txtDataEntry.SelectionStart = caretPosition
         End If
-        If cp = txtDataEntry.Text.Length Then
+        If caretPosition = txtDataEntry.Text.Length Then
             txtDataEntry.Text &= InputChar
             txtDataEntry.SelectionStart = txtDataEntry.Text.Length  'for consistency
-        ElseIf cp = 0 Then
+        ElseIf caretPosition = 0 Then
             txtDataEntry.Text = InputChar & txtDataEntry.Text
             txtDataEntry.SelectionStart = 1     'for consistency
         Else
-            txtDataEntry.Text = txtDataEntry.Text.Substring(0, cp) & InputChar & txtDataEntry.Text.Substring(cp)
-            txtDataEntry.SelectionStart = cp + 1
+            txtDataEntry.Text = txtDataEntry.Text.Substring(0, caretPosition) & InputChar & txtDataEntry.Text.Substring(caretPosition)
+            txtDataEntry.SelectionStart = caretPosition + 1
         End If
     End Sub
 
