@@ -423,7 +423,7 @@ Public Class UseDataHistory
     Public Sub DeleteHighlightedText()
         Dim DataHistoryNode As Xml.XmlNode
         Dim found As Boolean = False
-        Dim singleDateNode As Xml.XmlNode
+        Dim dataNode As Xml.XmlNode
 
         ' first undefault the settings and recreate
         tfbSettings.Undefault("dataHistory")
@@ -431,12 +431,12 @@ Public Class UseDataHistory
         ' go through all the dates to look for the value being sought
         DataHistoryNode = tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory")
         ' A copy of the list is walked: removing nodes while walking the XPath list would skip them
-        For Each singleDateNode In DataHistoryNode.SelectNodes("data").Cast(Of Xml.XmlNode)().ToList()
-            If singleDateNode.SelectSingleNode("text").InnerText = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex) Then
+        For Each dataNode In DataHistoryNode.SelectNodes("data").Cast(Of Xml.XmlNode)().ToList()
+            If dataNode.SelectSingleNode("text").InnerText = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex) Then
                 ' if showing all entries or the url matches the current page
-                If showingAllEntries OrElse singleDateNode.SelectSingleNode("url").InnerText.ToLower = CurrentBrowserPage.ToLower Then
+                If showingAllEntries OrElse dataNode.SelectSingleNode("url").InnerText.ToLower = CurrentBrowserPage.ToLower Then
                     ' if found, delete it
-                    tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory").RemoveChild(singleDateNode)
+                    tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory").RemoveChild(dataNode)
                     found = True
                 End If
             End If
@@ -473,10 +473,10 @@ Public Class UseDataHistory
         'Build the list
 
         Dim DataHistoryNode As Xml.XmlNode
-        Dim singleDateNode As Xml.XmlNode
+        Dim dataNode As Xml.XmlNode
         Dim arrHistory(0) As String
         Dim prevEntry As String
-        Dim aPerson As String
+        Dim entry As String
         Dim counter As Integer = 0
 
         'empty the history list
@@ -486,13 +486,13 @@ Public Class UseDataHistory
         ' now that we are cleared the user settings of the dataHistory in the settings.xml
         ' go through all the dates to look for the value being sought
         DataHistoryNode = tfbSettings.UserDocument.DocumentElement.SelectSingleNode("dataHistory")
-        For Each singleDateNode In DataHistoryNode.SelectNodes("data")
+        For Each dataNode In DataHistoryNode.SelectNodes("data")
             ' The page filter compares URLs with exact case, while DeleteHighlightedText ignores
             ' case.
-            If ShowAll OrElse singleDateNode.SelectSingleNode("url").InnerText = mCurrentBrowserPage Then
+            If ShowAll OrElse dataNode.SelectSingleNode("url").InnerText = mCurrentBrowserPage Then
                 ' the second condition checks if the url is correct or if we are showing all pages
                 ReDim Preserve arrHistory(counter)
-                arrHistory(counter) = singleDateNode.SelectSingleNode("text").InnerText
+                arrHistory(counter) = dataNode.SelectSingleNode("text").InnerText
                 counter += 1
             End If
 
@@ -508,10 +508,10 @@ Public Class UseDataHistory
         ' prevEntry starts as "", so entries with empty text are never listed. After sorting,
         ' equal texts sit next to each other and only the first is added. For texts "b", "", "a",
         ' "b" the list shows "a" and "b".
-        For Each aPerson In arrHistory
-            If aPerson <> prevEntry Then
-                Me.listDataHistory.Items.Add(aPerson)
-                prevEntry = aPerson
+        For Each entry In arrHistory
+            If entry <> prevEntry Then
+                Me.listDataHistory.Items.Add(entry)
+                prevEntry = entry
             End If
         Next
         ' An item stays selected because the use and delete actions index into the selection.
