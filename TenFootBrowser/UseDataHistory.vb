@@ -285,7 +285,7 @@ Public Class UseDataHistory
 
     Private Sub btnGreen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGreen.Click
         ' get the value from the listbox and set returnValue
-        mReturnValue = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex).ToString.Replace(" -c/r- ", Chr(13) & Chr(10))
+        mReturnValue = Me.listDataHistory.Items(Me.listDataHistory.SelectedIndex).ToString.Replace(" -c/r- ", vbCrLf)
         Me.Close()
     End Sub
 
