@@ -5,11 +5,11 @@ Public Class TrimURLHistory
     Dim lastKeyWasGreen As Boolean = False
     Dim lastKeyWasYellow As Boolean = False
     Private Sub TrimURLHistory_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim defaultSize As Double
+        Dim scaleFactor As Double
         Dim newSize As Integer
         Dim f As Font
         Dim pickerTrimDateFont As Font = pickerTrimDate.Font
-        Dim btnGreenFont As Font = btnRed.Font
+        Dim buttonFont As Font = btnRed.Font
         initialStatusLabelFont = labStatus.Font
         timeToShow = tfbSettings.GetIntegerSetting("timeToShowStatus", 1500)
         statusMargin = tfbSettings.GetIntegerSetting("statusMessageMargin", 30)
@@ -23,25 +23,25 @@ Public Class TrimURLHistory
             ' The designed client height is 200 and the form has no border, so this equals the
             ' scale factor. Scale moves and resizes controls but leaves fonts alone, hence the
             ' manual font step below.
-            defaultSize = Me.Height / 200
+            scaleFactor = Me.Height / 200
             Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
             Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
         Else
             Me.Scale(New SizeF(Screen.GetWorkingArea(Me).Width / 640, Screen.GetWorkingArea(Me).Width / 640))
-            defaultSize = Me.Width / 620
+            scaleFactor = Me.Width / 620
             Me.Left = (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
             Me.Top = (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
         End If
         ' The setting is a percentage, so 80 gives an opacity of 0.8.
         Opacity = tfbSettings.GetIntegerSetting("trimURLHistoryPageOpacity", 80) / 100
         ' Set fonts sensibly
-        newSize = pickerTrimDateFont.SizeInPoints * defaultSize
+        newSize = pickerTrimDateFont.SizeInPoints * scaleFactor
         f = New Font(pickerTrimDateFont.FontFamily, newSize, pickerTrimDateFont.Style)
         pickerTrimDate.Font = f
         ' All three buttons get the red button's design font scaled, for example 15.75pt * 2.25 =
         ' 35.4, stored as Integer 35.
-        newSize = btnGreenFont.SizeInPoints * defaultSize
-        f = New Font(btnGreenFont.FontFamily, newSize, btnGreenFont.Style)
+        newSize = buttonFont.SizeInPoints * scaleFactor
+        f = New Font(buttonFont.FontFamily, newSize, buttonFont.Style)
         btnRed.Font = f
         btnGreen.Font = f
         btnYellow.Font = f
