@@ -97,7 +97,7 @@ Public Class URLHistory
             ' A "SendX" action types X through SendKeys. A bare "Send" has nothing after it and
             ' falls through to the remote handler, which matches no case for it.
             If actionToTake.StartsWith("Send") AndAlso actionToTake.Length > 4 Then
-                My.Computer.Keyboard.SendKeys(CType(actionToTake.Substring(4), String))
+                My.Computer.Keyboard.SendKeys(actionToTake.Substring(4))
             Else
                 MceRemote_ButtonPressed(actionToTake)
             End If
