@@ -24,7 +24,7 @@ Public Class ManagePopups
     End Property
 
     Private Sub ManagePopups_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim dims As SizeF
+        Dim scaleSize As SizeF
         Const DefaultWidth As Double = 620
         Const DefaultHeight As Double = 400
         Dim scaleFactor As Double
@@ -39,14 +39,14 @@ Public Class ManagePopups
 
         ' Scale the window for TV viewing
         If CType(Screen.GetWorkingArea(Me).Width / 640, Single) > CType(Screen.GetWorkingArea(Me).Height / 480, Single) Then
-            dims = New SizeF(CType(Screen.GetWorkingArea(Me).Height / 480, Single), CType(Screen.GetWorkingArea(Me).Height / 480, Single))
-            Me.Scale(dims)
+            scaleSize = New SizeF(CType(Screen.GetWorkingArea(Me).Height / 480, Single), CType(Screen.GetWorkingArea(Me).Height / 480, Single))
+            Me.Scale(scaleSize)
             ' The factor is measured against the form's designed 620x400 size. With a scale of
             ' 2.25 the height becomes 900, so the factor is 900/400 = 2.25.
             scaleFactor = Me.Height / DefaultHeight
         Else
-            dims = New SizeF(CType(Screen.GetWorkingArea(Me).Width / 640, Single), CType(Screen.GetWorkingArea(Me).Width / 640, Single))
-            Me.Scale(dims)
+            scaleSize = New SizeF(CType(Screen.GetWorkingArea(Me).Width / 640, Single), CType(Screen.GetWorkingArea(Me).Width / 640, Single))
+            Me.Scale(scaleSize)
             scaleFactor = Me.Width / DefaultWidth
         End If
 
