@@ -29,9 +29,9 @@ Public Class UseFragment
 
         'resize window and controls
         Dim scaleFactor As Double
-        Dim oldWindowFont As Font
+        Dim oldListFont As Font
         Dim oldButtonFont As Font
-        oldWindowFont = listFragments.Font
+        oldListFont = listFragments.Font
         oldButtonFont = btnRed.Font
         ' Kept at its unscaled size so each ShowStatus call scales from the original instead of
         ' compounding.
@@ -63,7 +63,7 @@ Public Class UseFragment
         Dim scaledValue As Font
         ' Form.Scale resizes bounds but not fonts, so fonts are scaled by hand. Example: 15.75
         ' points times 2.25 rounds to 35.
-        scaledValue = New Font(oldWindowFont.FontFamily, CInt(oldWindowFont.SizeInPoints * scaleFactor), oldWindowFont.Style)
+        scaledValue = New Font(oldListFont.FontFamily, CInt(oldListFont.SizeInPoints * scaleFactor), oldListFont.Style)
         listFragments.Font = scaledValue
         scaledValue = New Font(oldButtonFont.FontFamily, CInt(oldButtonFont.SizeInPoints * scaleFactor), oldButtonFont.Style)
         btnRed.Font = scaledValue
