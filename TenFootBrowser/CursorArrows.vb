@@ -46,7 +46,7 @@ Public Class CursorArrows
 
     End Sub
 
-    Private Sub MceRemote_ButtonPressed(ByVal keysToSend As String) Handles MceRemote.ButtonPressed
+    Private Sub MceRemote_ButtonPressed(ByVal actionToTake As String) Handles MceRemote.ButtonPressed
         'Just close the form.
         Me.Close()
     End Sub

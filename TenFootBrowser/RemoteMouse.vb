@@ -109,8 +109,8 @@ Public Class RemoteMouse
         End If
     End Sub
 
-    Private Sub MceRemote_ButtonPressed(ByVal keysToSend As String) Handles MceRemote.ButtonPressed
-        Select Case keysToSend
+    Private Sub MceRemote_ButtonPressed(ByVal actionToTake As String) Handles MceRemote.ButtonPressed
+        Select Case actionToTake
             Case "ZoomIn"
                 RightClick()
             Case "ZoomOut"
