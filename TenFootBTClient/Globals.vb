@@ -85,7 +85,7 @@ Module Globals
         Dim averageUploadRateToDate As Double
         Dim latestUploadRate As Double
         Dim latestDownloadRate As Double
-        Dim tempValue As Double
+        Dim progressForSpread As Double
         Dim downloadedBytes As Long
         Dim uploadedBytes As Long
         Dim downloadedBytesAtStart As Long

@@ -2443,10 +2443,10 @@ Public Class Main
                 If myTorrents(i).status = "Started" Then
                     If myTorrents(i).torrentManager.State = TorrentState.Downloading OrElse myTorrents(i).torrentManager.State = TorrentState.Hashing Then
                         DownloadCount += 1
-                        ' tempValue carries this torrent's Progress into the limit loops below. It
+                        ' progressForSpread carries this torrent's Progress into the limit loops below. It
                         ' is refreshed only for torrents counted here.
-                        myTorrents(i).tempValue = myTorrents(i).torrentManager.Progress
-                        TotalDownloadProgress += myTorrents(i).tempValue
+                        myTorrents(i).progressForSpread = myTorrents(i).torrentManager.Progress
+                        TotalDownloadProgress += myTorrents(i).progressForSpread
                     ElseIf myTorrents(i).torrentManager.State = TorrentState.Seeding Then
                         SeedCount += 1
                     End If
@@ -2485,9 +2485,9 @@ Public Class Main
                         myTorrents(i).torrentManager.Settings.MaxDownloadSpeed = OneIfZero(downloadRateMinimum)
                         ' downloadRateExtra is only set in the progress-weighted branch, which
                         ' runs only when TotalDownloadProgress is non-zero, so this never divides
-                        ' by zero. tempValue is the Progress captured in the counting pass above.
+                        ' by zero. progressForSpread is the Progress captured in the counting pass above.
                         If downloadRateExtra > 0 Then
-                            myTorrents(i).torrentManager.Settings.MaxDownloadSpeed += CInt(myTorrents(i).tempValue / TotalDownloadProgress * downloadRateExtra)
+                            myTorrents(i).torrentManager.Settings.MaxDownloadSpeed += CInt(myTorrents(i).progressForSpread / TotalDownloadProgress * downloadRateExtra)
                         End If
                     End If
                 End If
@@ -2542,7 +2542,7 @@ Public Class Main
                         ' uploadRateExtra is only set in the progress-weighted branch, where
                         ' TotalDownloadProgress is non-zero, so this never divides by zero.
                         If uploadRateExtra > 0 Then
-                            myTorrents(i).torrentManager.Settings.MaxUploadSpeed += CInt(myTorrents(i).tempValue / TotalDownloadProgress * uploadRateExtra)
+                            myTorrents(i).torrentManager.Settings.MaxUploadSpeed += CInt(myTorrents(i).progressForSpread / TotalDownloadProgress * uploadRateExtra)
                         End If
 
                     ElseIf myTorrents(i).torrentManager.State = TorrentState.Seeding Then
