@@ -105,12 +105,12 @@ Public Class TorrentSetting
         'delete torrent entries that are older than deleteTorrentsAfterDays
         '(this is done to keep the settings document from growing over the life of the program)
         Dim deleteTorrentsAfterDays As Integer = mSettings.GetIntegerSetting("deleteTorrentsAfterDays", 14)
-        Dim exit_while As Boolean = True
+        Dim scanAgain As Boolean = True
         ' Removing a child while a For Each walks ChildNodes would disturb the enumeration, so
         ' each removal leaves the For and the scan restarts from the first child until a full pass
         ' removes nothing.
-        While exit_while
-            exit_while = False
+        While scanAgain
+            scanAgain = False
             For Each childNode As XmlNode In mSettings.UserDocument.DocumentElement.SelectSingleNode("torrents").ChildNodes
                 If childNode.SelectSingleNode("lastUsed") IsNot Nothing Then
                     Dim lastUsedDate As Date = childNode.SelectSingleNode("lastUsed").InnerText()
@@ -119,7 +119,7 @@ Public Class TorrentSetting
                     If lastUsedDate.AddDays(deleteTorrentsAfterDays) < Now() Then
                         TorrentsNode.RemoveChild(childNode)
                         ' the list is changed...exit for
-                        exit_while = True
+                        scanAgain = True
                         Exit For
                     End If
                 End If
