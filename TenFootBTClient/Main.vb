@@ -1092,22 +1092,22 @@ Public Class Main
                     ' The new entry sits at index numberOfTorrents but is counted only when the
                     ' count is raised at the end of this block. An early Exit For leaves it
                     ' uncounted, and the next ReDim reuses the slot.
-                    Dim nT As Integer = numberOfTorrents
+                    Dim newEntry As Integer = numberOfTorrents
 
-                    myTorrents(nT).uploadedBytes = 0
-                    myTorrents(nT).downloadedBytes = 0
-                    myTorrents(nT).showingPage = 0
+                    myTorrents(newEntry).uploadedBytes = 0
+                    myTorrents(newEntry).downloadedBytes = 0
+                    myTorrents(newEntry).showingPage = 0
                     'Averaging list
-                    myTorrents(nT).ticksToDate = 0
-                    myTorrents(nT).averageDownloadRateToDate = 0
-                    myTorrents(nT).averageUploadRateToDate = 0
+                    myTorrents(newEntry).ticksToDate = 0
+                    myTorrents(newEntry).averageDownloadRateToDate = 0
+                    myTorrents(newEntry).averageUploadRateToDate = 0
                     ' Reset the TicksOfZeroRate 
-                    myTorrents(nT).ticksOfLowUploadRate = 0
-                    myTorrents(nT).ticksOfLowDownloadrate = 0
+                    myTorrents(newEntry).ticksOfLowUploadRate = 0
+                    myTorrents(newEntry).ticksOfLowDownloadrate = 0
                     ' Also disable the averaging 
-                    myTorrents(nT).timeOfLastTick = Nothing
+                    myTorrents(newEntry).timeOfLastTick = Nothing
 
-                    myTorrents(nT).torrentFileName = theseTorrentFiles(i).Name
+                    myTorrents(newEntry).torrentFileName = theseTorrentFiles(i).Name
 
                     'First and restarted - we note but don't do anything with it at this point
                     Dim existingSettings As New TorrentSetting(theseTorrentFiles(i).Name, tfbSettings)
@@ -2600,19 +2600,18 @@ Public Class Main
 
         If Not isLogging Then Exit Sub
 
-        Dim nT As Integer = TorrentNumber
         Dim logFileName As String
 
-        If myTorrents(nT).logStream Is Nothing Then
+        If myTorrents(TorrentNumber).logStream Is Nothing Then
 
-            logFileName = GetLogFileName(myTorrents(nT).torrentFileName)
-            myTorrents(nT).logStream = New IO.FileStream(IO.Path.Combine(torrentFolder, logFileName), IO.FileMode.Append)
-            myTorrents(nT).logStreamWriter = New IO.StreamWriter(myTorrents(nT).logStream, System.Text.Encoding.ASCII)
-            myTorrents(nT).logStreamWriter.AutoFlush = True
+            logFileName = GetLogFileName(myTorrents(TorrentNumber).torrentFileName)
+            myTorrents(TorrentNumber).logStream = New IO.FileStream(IO.Path.Combine(torrentFolder, logFileName), IO.FileMode.Append)
+            myTorrents(TorrentNumber).logStreamWriter = New IO.StreamWriter(myTorrents(TorrentNumber).logStream, System.Text.Encoding.ASCII)
+            myTorrents(TorrentNumber).logStreamWriter.AutoFlush = True
 
         End If
 
-        myTorrents(nT).logStreamWriter.WriteLine(LogEntry)
+        myTorrents(TorrentNumber).logStreamWriter.WriteLine(LogEntry)
 
     End Sub
 
