@@ -2017,10 +2017,10 @@ Public Class Main
                             Dim swT As New StringBuilder(1024)
                             swT.Append(RegionaliseText("basics1", "Status: ") & myTorrents(myTorrent).torrentManager.State.ToString & vbCrLf)
                             ' elapsedtime is in milliseconds; the page shows whole seconds.
-                            Dim ET As Integer = CInt(myTorrents(myTorrent).elapsedtime / 1000)
-                            If ET > 0 Then
+                            Dim elapsedSeconds As Integer = CInt(myTorrents(myTorrent).elapsedtime / 1000)
+                            If elapsedSeconds > 0 Then
                                 swT.Append(RegionaliseText("basics14", "Elapsed time") & ": ")
-                                ShowTimeInterval(swT, New TimeSpan(0, 0, ET))
+                                ShowTimeInterval(swT, New TimeSpan(0, 0, elapsedSeconds))
                                 swT.Append(vbCrLf)
                             End If
                             Dim totHours As Integer = 0
