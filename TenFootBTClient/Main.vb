@@ -1363,11 +1363,11 @@ Public Class Main
                             End Try
                             End If
                         Else
-                            Dim fI As New System.IO.FileInfo(IO.Path.Combine(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name))
+                            Dim downloadedFile As New System.IO.FileInfo(IO.Path.Combine(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name))
                             ' The completedDownLoadLocations lookup is keyed by the extension
                             ' without its dot: film.mkv looks up mkv. An empty result falls back
                             ' to completedTorrentFolder.
-                            Dim saveFileLocation As String = tfbSettings.LookupValue("completedDownLoadLocations", fI.Extension.Replace(".", ""))
+                            Dim saveFileLocation As String = tfbSettings.LookupValue("completedDownLoadLocations", downloadedFile.Extension.Replace(".", ""))
                             If saveFileLocation = "" Then saveFileLocation = completedTorrentFolder
                             If Not IsInsideFolder(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name) OrElse _
                                     Not IsInsideFolder(saveFileLocation, myTorrents(whichTorrent).torrentManager.Torrent.Name) Then
