@@ -1721,7 +1721,7 @@ Public Class Main
         Dim downloadSpeed As Double = 0
         Dim uploadSpeed As Double = 0
         Dim uploadAverageSpeed As Double = 0
-        Dim dhtNodes As Integer = 0
+        Dim availablePeers As Integer = 0
         Dim seedingPercentage As Double = 0
         Dim hashFails As Integer = 0
 
@@ -1828,7 +1828,7 @@ Public Class Main
             hashFails = myTorrents(myTorrent).torrentManager.HashFails
 
             ' Count peers thta are available to download (could be slow because the tracker is busy?
-            dhtNodes = myTorrents(myTorrent).torrentManager.Peers.Available
+            availablePeers = myTorrents(myTorrent).torrentManager.Peers.Available
 
             ' Create the log entry if we are logging
             If LogProgress AndAlso isLogging OrElse UpdateScreen Then
