@@ -607,7 +607,7 @@ Public Class Tuning
     ''' <summary>
     ''' Removing UPnP means nothing without UPnP, so that row is greyed out while UPnP is No.
     ''' </summary>
-    Private Sub liUPnP_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles llUPnP.TextChanged
+    Private Sub llUPnP_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles llUPnP.TextChanged
         If llUPnP.Text = RegionaliseText("tuning1", "Yes") Then
             llRemoveUPnP.Enabled = True
             labTuning7.ForeColor = Color.Yellow
