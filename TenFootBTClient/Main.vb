@@ -1092,22 +1092,22 @@ Public Class Main
                     ' The new entry sits at index numberOfTorrents but is counted only when the
                     ' count is raised at the end of this block. An early Exit For leaves it
                     ' uncounted, and the next ReDim reuses the slot.
-                    Dim nT As Integer = numberOfTorrents
+                    Dim newEntry As Integer = numberOfTorrents
 
-                    myTorrents(nT).uploadedBytes = 0
-                    myTorrents(nT).downloadedBytes = 0
-                    myTorrents(nT).showingPage = 0
+                    myTorrents(newEntry).uploadedBytes = 0
+                    myTorrents(newEntry).downloadedBytes = 0
+                    myTorrents(newEntry).showingPage = 0
                     'Averaging list
-                    myTorrents(nT).ticksToDate = 0
-                    myTorrents(nT).averageDownloadRateToDate = 0
-                    myTorrents(nT).averageUploadRateToDate = 0
+                    myTorrents(newEntry).ticksToDate = 0
+                    myTorrents(newEntry).averageDownloadRateToDate = 0
+                    myTorrents(newEntry).averageUploadRateToDate = 0
                     ' Reset the TicksOfZeroRate 
-                    myTorrents(nT).ticksOfLowUploadRate = 0
-                    myTorrents(nT).ticksOfLowDownloadrate = 0
+                    myTorrents(newEntry).ticksOfLowUploadRate = 0
+                    myTorrents(newEntry).ticksOfLowDownloadrate = 0
                     ' Also disable the averaging 
-                    myTorrents(nT).timeOfLastTick = Nothing
+                    myTorrents(newEntry).timeOfLastTick = Nothing
 
-                    myTorrents(nT).torrentFileName = theseTorrentFiles(i).Name
+                    myTorrents(newEntry).torrentFileName = theseTorrentFiles(i).Name
 
                     'First and restarted - we note but don't do anything with it at this point
                     Dim existingSettings As New TorrentSetting(theseTorrentFiles(i).Name, tfbSettings)
@@ -1363,11 +1363,11 @@ Public Class Main
                             End Try
                             End If
                         Else
-                            Dim fI As New System.IO.FileInfo(IO.Path.Combine(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name))
+                            Dim downloadedFile As New System.IO.FileInfo(IO.Path.Combine(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name))
                             ' The completedDownLoadLocations lookup is keyed by the extension
                             ' without its dot: film.mkv looks up mkv. An empty result falls back
                             ' to completedTorrentFolder.
-                            Dim saveFileLocation As String = tfbSettings.LookupValue("completedDownLoadLocations", fI.Extension.Replace(".", ""))
+                            Dim saveFileLocation As String = tfbSettings.LookupValue("completedDownLoadLocations", downloadedFile.Extension.Replace(".", ""))
                             If saveFileLocation = "" Then saveFileLocation = completedTorrentFolder
                             If Not IsInsideFolder(IO.Path.Combine(torrentFolder, "Downloads"), myTorrents(whichTorrent).torrentManager.Torrent.Name) OrElse _
                                     Not IsInsideFolder(saveFileLocation, myTorrents(whichTorrent).torrentManager.Torrent.Name) Then
@@ -1721,7 +1721,7 @@ Public Class Main
         Dim downloadSpeed As Double = 0
         Dim uploadSpeed As Double = 0
         Dim uploadAverageSpeed As Double = 0
-        Dim dhtNodes As Integer = 0
+        Dim availablePeers As Integer = 0
         Dim seedingPercentage As Double = 0
         Dim hashFails As Integer = 0
 
@@ -1828,7 +1828,7 @@ Public Class Main
             hashFails = myTorrents(myTorrent).torrentManager.HashFails
 
             ' Count peers thta are available to download (could be slow because the tracker is busy?
-            dhtNodes = myTorrents(myTorrent).torrentManager.Peers.Available
+            availablePeers = myTorrents(myTorrent).torrentManager.Peers.Available
 
             ' Create the log entry if we are logging
             If LogProgress AndAlso isLogging OrElse UpdateScreen Then
@@ -2017,10 +2017,10 @@ Public Class Main
                             Dim swT As New StringBuilder(1024)
                             swT.Append(RegionaliseText("basics1", "Status: ") & myTorrents(myTorrent).torrentManager.State.ToString & vbCrLf)
                             ' elapsedtime is in milliseconds; the page shows whole seconds.
-                            Dim ET As Integer = CInt(myTorrents(myTorrent).elapsedtime / 1000)
-                            If ET > 0 Then
+                            Dim elapsedSeconds As Integer = CInt(myTorrents(myTorrent).elapsedtime / 1000)
+                            If elapsedSeconds > 0 Then
                                 swT.Append(RegionaliseText("basics14", "Elapsed time") & ": ")
-                                ShowTimeInterval(swT, New TimeSpan(0, 0, ET))
+                                ShowTimeInterval(swT, New TimeSpan(0, 0, elapsedSeconds))
                                 swT.Append(vbCrLf)
                             End If
                             Dim totHours As Integer = 0
@@ -2443,10 +2443,10 @@ Public Class Main
                 If myTorrents(i).status = "Started" Then
                     If myTorrents(i).torrentManager.State = TorrentState.Downloading OrElse myTorrents(i).torrentManager.State = TorrentState.Hashing Then
                         DownloadCount += 1
-                        ' tempValue carries this torrent's Progress into the limit loops below. It
+                        ' progressForSpread carries this torrent's Progress into the limit loops below. It
                         ' is refreshed only for torrents counted here.
-                        myTorrents(i).tempValue = myTorrents(i).torrentManager.Progress
-                        TotalDownloadProgress += myTorrents(i).tempValue
+                        myTorrents(i).progressForSpread = myTorrents(i).torrentManager.Progress
+                        TotalDownloadProgress += myTorrents(i).progressForSpread
                     ElseIf myTorrents(i).torrentManager.State = TorrentState.Seeding Then
                         SeedCount += 1
                     End If
@@ -2485,9 +2485,9 @@ Public Class Main
                         myTorrents(i).torrentManager.Settings.MaxDownloadSpeed = OneIfZero(downloadRateMinimum)
                         ' downloadRateExtra is only set in the progress-weighted branch, which
                         ' runs only when TotalDownloadProgress is non-zero, so this never divides
-                        ' by zero. tempValue is the Progress captured in the counting pass above.
+                        ' by zero. progressForSpread is the Progress captured in the counting pass above.
                         If downloadRateExtra > 0 Then
-                            myTorrents(i).torrentManager.Settings.MaxDownloadSpeed += CInt(myTorrents(i).tempValue / TotalDownloadProgress * downloadRateExtra)
+                            myTorrents(i).torrentManager.Settings.MaxDownloadSpeed += CInt(myTorrents(i).progressForSpread / TotalDownloadProgress * downloadRateExtra)
                         End If
                     End If
                 End If
@@ -2542,7 +2542,7 @@ Public Class Main
                         ' uploadRateExtra is only set in the progress-weighted branch, where
                         ' TotalDownloadProgress is non-zero, so this never divides by zero.
                         If uploadRateExtra > 0 Then
-                            myTorrents(i).torrentManager.Settings.MaxUploadSpeed += CInt(myTorrents(i).tempValue / TotalDownloadProgress * uploadRateExtra)
+                            myTorrents(i).torrentManager.Settings.MaxUploadSpeed += CInt(myTorrents(i).progressForSpread / TotalDownloadProgress * uploadRateExtra)
                         End If
 
                     ElseIf myTorrents(i).torrentManager.State = TorrentState.Seeding Then
@@ -2600,19 +2600,18 @@ Public Class Main
 
         If Not isLogging Then Exit Sub
 
-        Dim nT As Integer = TorrentNumber
         Dim logFileName As String
 
-        If myTorrents(nT).logStream Is Nothing Then
+        If myTorrents(TorrentNumber).logStream Is Nothing Then
 
-            logFileName = GetLogFileName(myTorrents(nT).torrentFileName)
-            myTorrents(nT).logStream = New IO.FileStream(IO.Path.Combine(torrentFolder, logFileName), IO.FileMode.Append)
-            myTorrents(nT).logStreamWriter = New IO.StreamWriter(myTorrents(nT).logStream, System.Text.Encoding.ASCII)
-            myTorrents(nT).logStreamWriter.AutoFlush = True
+            logFileName = GetLogFileName(myTorrents(TorrentNumber).torrentFileName)
+            myTorrents(TorrentNumber).logStream = New IO.FileStream(IO.Path.Combine(torrentFolder, logFileName), IO.FileMode.Append)
+            myTorrents(TorrentNumber).logStreamWriter = New IO.StreamWriter(myTorrents(TorrentNumber).logStream, System.Text.Encoding.ASCII)
+            myTorrents(TorrentNumber).logStreamWriter.AutoFlush = True
 
         End If
 
-        myTorrents(nT).logStreamWriter.WriteLine(LogEntry)
+        myTorrents(TorrentNumber).logStreamWriter.WriteLine(LogEntry)
 
     End Sub
 
