@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports System.Windows.Forms
 Imports TenFootClasses
-Imports Pop3MimeClient.Pop3MimeClient
+Imports Pop3
 
 Public Class Main
     Private initialStatusLabelFont As Font

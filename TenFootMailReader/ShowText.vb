@@ -1,6 +1,5 @@
 Option Strict On
 
-Imports TeFConfig
 Imports TenFootClasses
 
 ''' <summary>
