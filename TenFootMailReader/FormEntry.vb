@@ -17,7 +17,7 @@ Public Class FormEntry
     ''' </summary>
     Private mFormValue As String = ""
 
-    Public Property FormElelementName() As String
+    Public Property FormElementName() As String
         Get
             Return mFormElementName
         End Get
@@ -139,7 +139,7 @@ Public Class FormEntry
         ' Retrieve key info for this page
         Dim data_entry As XmlNode = Nothing
         ' The first formElement whose name matches is used. Load throws if none matches, so
-        ' FormElelementName must be set before the form is shown.
+        ' FormElementName must be set before the form is shown.
         For Each dataEntryNode As XmlNode In tfbSettings.SettingsDocument.DocumentElement.SelectNodes("formElement")
             If dataEntryNode.SelectSingleNode("name").InnerText = mFormElementName Then
                 data_entry = dataEntryNode
@@ -190,7 +190,7 @@ Public Class FormEntry
         firstActivation = False
     End Sub
 
-    Private Sub DatEntry_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnGreen.KeyDown, btnRed.KeyDown, txtDataEntry.KeyDown
+    Private Sub DataEntry_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, btnGreen.KeyDown, btnRed.KeyDown, txtDataEntry.KeyDown
 
         ' Modifier keys alone are ignored, so the chorded key arrives in a later KeyDown with
         ' e.Shift set.

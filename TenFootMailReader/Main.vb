@@ -231,7 +231,7 @@ Public Class Main
 
         If Not validAuthentication Then
             Dim getPassword As New FormEntry
-            getPassword.FormElelementName = "authenticate"
+            getPassword.FormElementName = "authenticate"
             getPassword.FormValue = ""
             getPassword.ShowDialog()
             Select Case getPassword.FormValue
@@ -361,7 +361,7 @@ RedoTitle:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "title"
+            userEntry.FormElementName = "title"
             userEntry.FormValue = AccountTitle
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -403,7 +403,7 @@ RedoAddress:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "address"
+            userEntry.FormElementName = "address"
             userEntry.FormValue = AccountAddress
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -430,7 +430,7 @@ RedoId:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "id"
+            userEntry.FormElementName = "id"
             userEntry.FormValue = AccountId
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -464,7 +464,7 @@ RedoPassword:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "password"
+            userEntry.FormElementName = "password"
             userEntry.FormValue = AccountPassword
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -491,7 +491,7 @@ RedoSSL:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "useSSL"
+            userEntry.FormElementName = "useSSL"
             If AccountUseSSL Then
                 userEntry.FormValue = "Y"
             Else
@@ -532,7 +532,7 @@ RedoPort:
             ElseIf Not AccountUseSSL AndAlso AccountPort = 0 Then
                 AccountPort = 110
             End If
-            userEntry.FormElelementName = "port"
+            userEntry.FormElementName = "port"
             userEntry.FormValue = AccountPort.ToString
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -564,7 +564,7 @@ RedoPort:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "protectionPassword"
+            userEntry.FormElementName = "protectionPassword"
             userEntry.FormValue = AccountEncryptionPassword
             userEntry.ShowDialog()
 
@@ -616,7 +616,7 @@ Restart:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "changeAccount"
+            userEntry.FormElementName = "changeAccount"
             userEntry.FormValue = "Y"
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim.ToUpper
@@ -662,7 +662,7 @@ Restart:
             If existingAuthentication = "" Then
                 ' need to authenticate first
                 userEntry = New FormEntry
-                userEntry.FormElelementName = "authenticate"
+                userEntry.FormElementName = "authenticate"
                 userEntry.FormValue = ""
                 userEntry.ShowDialog()
                 Select Case userEntry.FormValue

@@ -53,7 +53,7 @@ Public Class MailReaderTests
 
     ' Presses keys through the form's own KeyDown handler
     Private Shared Sub Press(ByVal form As Form, ByVal ParamArray keys() As Keys)
-        Dim handler As String = If(TypeOf form Is FormEntry, "DatEntry_KeyDown", form.GetType.Name & "_KeyDown")
+        Dim handler As String = If(TypeOf form Is FormEntry, "DataEntry_KeyDown", form.GetType.Name & "_KeyDown")
         If TypeOf form Is TenFootMailReader.Main Then handler = "Mail_KeyDown"
         For Each key As Keys In keys
             CallMember(form, handler, form, New KeyEventArgs(key))
@@ -69,7 +69,7 @@ Public Class MailReaderTests
     ' Answers the entry form, which must ask for the named element
     Private Shared Function Entry(ByVal name As String, ByVal act As Action(Of FormEntry)) As Action(Of FormEntry)
         Return Sub(f)
-                   Assert.Equal(name, f.FormElelementName)
+                   Assert.Equal(name, f.FormElementName)
                    act(f)
                End Sub
     End Function
