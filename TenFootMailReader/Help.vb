@@ -69,7 +69,7 @@ Public Class Help
         End If
     End Sub
 
-    Private Sub txtStatus_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtHelp.MouseDown
+    Private Sub txtHelp_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtHelp.MouseDown
         Me.Close()
     End Sub
 

@@ -163,7 +163,7 @@ Public Class ShowText
 
     End Sub
 
-    Private Sub txtHelp_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles txtText.PreviewKeyDown
+    Private Sub txtText_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles txtText.PreviewKeyDown
 
         Select Case e.KeyCode
 
