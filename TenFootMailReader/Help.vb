@@ -28,7 +28,7 @@ Public Class Help
         Dim factoredSize As SizeF
         Dim textBoxFontOriginal As Font = txtHelp.Font
         Dim textBoxFont As Font
-        Dim widthScale As Double
+        Dim scaleFactor As Double
 
         'Resize and centre the form
         If CSng(Screen.GetWorkingArea(Me).Width / 640) > CSng(Screen.GetWorkingArea(Me).Height / 480) Then
@@ -38,11 +38,11 @@ Public Class Help
             Me.Scale(factoredSize)
             ' After scaling, height / 480 equals the applied factor, which the font size reuses
             ' below.
-            widthScale = Me.Height / 480
+            scaleFactor = Me.Height / 480
         Else
             factoredSize = New SizeF(Screen.GetWorkingArea(Me).Width / 640, Screen.GetWorkingArea(Me).Width / 640)
             Me.Scale(factoredSize)
-            widthScale = Me.Width / 620
+            scaleFactor = Me.Width / 620
         End If
         Me.Left = Screen.GetWorkingArea(Me).Left + (Screen.GetWorkingArea(Me).Width - Me.Width) / 2
         Me.Top = Screen.GetWorkingArea(Me).Top + (Screen.GetWorkingArea(Me).Height - Me.Height) / 2
@@ -54,7 +54,7 @@ Public Class Help
         txtHelp.BackColor = System.Drawing.Color.FromArgb(Convert.ToInt32(tfbSettings.GetStringSetting("helpPageColour", "0"), 16) - 16777216)
         txtHelp.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(tfbSettings.GetStringSetting("helpColour", "FFFF00"), 16) - 16777216)
         ' Scale does not resize the font, so it is scaled here; e.g. 24 * 2.25 = 54 pt.
-        textBoxFont = New Font(textBoxFontOriginal.FontFamily, CSng(tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * widthScale), textBoxFontOriginal.Style)
+        textBoxFont = New Font(textBoxFontOriginal.FontFamily, CSng(tfbSettings.GetIntegerSetting("helpPageBaseFont", 24) * scaleFactor), textBoxFontOriginal.Style)
         txtHelp.Font = textBoxFont
         txtHelp.Text = mHelpText
         txtHelp.SelectionStart = 0
@@ -122,27 +122,27 @@ Public Class Help
             Dim iLine As Integer
             Dim iSearch As Integer
             Dim iCharPos As Integer
-            Dim iNewPosition As Integer
-            Dim iSeekPostitionX As Integer
+            Dim iLineHeight As Integer
+            Dim iNextLineY As Integer
 
             iCharPos = txtHelp.GetCharIndexFromPosition(New Point(1, 1))
             iLine = txtHelp.GetLineFromCharIndex(iCharPos)
-            iNewPosition = 0
+            iLineHeight = 0
 
             ' Measures one line's height as the Y gap to the next line.
             For iSearch = iCharPos To txtHelp.Text.Length - 1
                 If txtHelp.GetLineFromCharIndex(iSearch) > iLine Then
-                    iSeekPostitionX = txtHelp.GetPositionFromCharIndex(iSearch).Y
-                    iNewPosition = iSeekPostitionX - txtHelp.GetPositionFromCharIndex(iCharPos).Y
+                    iNextLineY = txtHelp.GetPositionFromCharIndex(iSearch).Y
+                    iLineHeight = iNextLineY - txtHelp.GetPositionFromCharIndex(iCharPos).Y
                     Exit For
                 End If
             Next
 
-            If iNewPosition <> 0 Then
+            If iLineHeight <> 0 Then
                 ' Puts the caret on the first character that would drop below the bottom after a
                 ' one-line shift, so exactly one more line scrolls in.
                 For iSearch = iCharPos To txtHelp.Text.Length - 1
-                    If txtHelp.GetPositionFromCharIndex(iSearch).Y + iNewPosition > txtHelp.Height Then
+                    If txtHelp.GetPositionFromCharIndex(iSearch).Y + iLineHeight > txtHelp.Height Then
                         txtHelp.SelectionStart = iSearch
                         txtHelp.ScrollToCaret()
                         Exit For
