@@ -122,7 +122,7 @@ Public Class ShowText
             ' points. At a factor of 2.25, 24 pt becomes 54 pt.
             newTextFont = New Font(txtTextFont.FontFamily, CType(txtTextFont.SizeInPoints * ScaleFactor, Integer), txtTextFont.Style)
         Else
-            newTextFont = New Font(txtTextFont.FontFamily, CType(newTextFontSize, Single), txtTextFont.Style)
+            newTextFont = New Font(txtTextFont.FontFamily, newTextFontSize, txtTextFont.Style)
         End If
         txtText.Font = newTextFont
 
@@ -248,17 +248,17 @@ Public Class ShowText
 
                 If txtText.WordWrap Then
 
-                    Dim lineOfrichTextBox As Integer
+                    Dim topVisibleLine As Integer
                     Dim charIndexOfFirstCharInLine As Integer
                     ' The character at (1,1) is the first one shown, so its line is the top
                     ' visible line. Walking back finds the last character of the line above. At
                     ' the very top the loop does not run and nothing moves, but the key is still
                     ' swallowed.
                     charIndexOfFirstCharInLine = txtText.GetCharIndexFromPosition(New Point(1, 1))
-                    lineOfrichTextBox = txtText.GetLineFromCharIndex(charIndexOfFirstCharInLine)
+                    topVisibleLine = txtText.GetLineFromCharIndex(charIndexOfFirstCharInLine)
                     Dim i As Integer
                     For i = charIndexOfFirstCharInLine - 1 To 0 Step -1
-                        If txtText.GetLineFromCharIndex(i) < lineOfrichTextBox Then
+                        If txtText.GetLineFromCharIndex(i) < topVisibleLine Then
                             txtText.SelectionStart = i
                             txtText.ScrollToCaret()
                             Exit For
@@ -272,29 +272,29 @@ Public Class ShowText
 
                 If txtText.WordWrap Then
 
-                    Dim lineOfrichTextBox1 As Integer
-                    Dim charIndexOfFirstCharInLine1 As Integer
-                    charIndexOfFirstCharInLine1 = txtText.GetCharIndexFromPosition(New Point(1, 1))
-                    lineOfrichTextBox1 = txtText.GetLineFromCharIndex(charIndexOfFirstCharInLine1)
+                    Dim topVisibleLine As Integer
+                    Dim charIndexOfFirstCharInLine As Integer
+                    charIndexOfFirstCharInLine = txtText.GetCharIndexFromPosition(New Point(1, 1))
+                    topVisibleLine = txtText.GetLineFromCharIndex(charIndexOfFirstCharInLine)
                     Dim lineHeight As Integer = 0
-                    Dim i1 As Integer
+                    Dim i As Integer
                     ' Measure one line's height as the Y gap between the top visible line and the
                     ' next one. It stays zero when the top line is the last line, and then nothing
                     ' scrolls.
-                    For i1 = charIndexOfFirstCharInLine1 To txtText.Text.Length - 1
-                        If txtText.GetLineFromCharIndex(i1) > lineOfrichTextBox1 Then
-                            Dim pt As Point = txtText.GetPositionFromCharIndex(i1)
-                            lineHeight = pt.Y - txtText.GetPositionFromCharIndex(charIndexOfFirstCharInLine1).Y
+                    For i = charIndexOfFirstCharInLine To txtText.Text.Length - 1
+                        If txtText.GetLineFromCharIndex(i) > topVisibleLine Then
+                            Dim pt As Point = txtText.GetPositionFromCharIndex(i)
+                            lineHeight = pt.Y - txtText.GetPositionFromCharIndex(charIndexOfFirstCharInLine).Y
                             Exit For
                         End If
                     Next
                     If Not lineHeight = 0 Then
-                        Dim i2 As Integer
+                        Dim j As Integer
                         ' Find the first character whose line would run past the bottom edge, then
                         ' scroll just far enough to bring it into view.
-                        For i2 = charIndexOfFirstCharInLine1 To txtText.Text.Length - 1
-                            If txtText.GetPositionFromCharIndex(i2).Y + lineHeight > txtText.Height Then
-                                txtText.SelectionStart = i2
+                        For j = charIndexOfFirstCharInLine To txtText.Text.Length - 1
+                            If txtText.GetPositionFromCharIndex(j).Y + lineHeight > txtText.Height Then
+                                txtText.SelectionStart = j
                                 txtText.ScrollToCaret()
                                 Exit For
                             End If
