@@ -381,9 +381,9 @@ Public Class ShowTitles
         Else
             ' Try and get Plain Text from Entities
             For Each entity As RxMailMessage In message.Entities
-                Dim plaintextMesssage As String = GetPlainText(entity)
-                If IsNotEmpty(plaintextMesssage) Then
-                    Return plaintextMesssage
+                Dim plaintextMessage As String = GetPlainText(entity)
+                If IsNotEmpty(plaintextMessage) Then
+                    Return plaintextMessage
                 End If
             Next
             Return ""
