@@ -414,9 +414,9 @@ Public Class ShowTitles
     Public Function RemoveDecoding(ByVal FromText As String) As String
         Dim CharSet As String
         Dim BytesOut() As Byte
-        Dim PotentiallyQS As String
-        Dim QSBytes As Integer
-        Dim QSout As Integer
+        Dim EncodedText As String
+        Dim EncodedIndex As Integer
+        Dim BytesOutCount As Integer
         Dim DecodedText As String
         Dim FirstPart As String
         Dim SecondPart As String
@@ -424,12 +424,12 @@ Public Class ShowTitles
         ' Find the location of the =? characters
         Dim DecodeStart As Integer = FromText.IndexOf("=?")
         If DecodeStart < 0 Then Return FromText
-        '005: just a sanity check
+        ' just a sanity check
         If DecodeStart + 2 = FromText.Length Then Return FromText
-        '010: Find the second ? and get the text between the =? and ?
+        ' Find the second ? and get the text between the =? and ?
         Dim PartLength As Integer = FromText.Substring(DecodeStart + 2).IndexOf("?")
         If PartLength < 0 Then Return FromText
-        '015: just a sanity check
+        ' just a sanity check
         If DecodeStart + 2 + PartLength + 1 = FromText.Length Then Return FromText
         ' PartLength becomes the absolute index of the second "?". For "=?UTF-8?Q?Caf=C3=A9?="
         ' that gives DecodeStart 0, PartLength 7, PartLength2 9 and DecodeEnd 19, and the charset
@@ -446,38 +446,38 @@ Public Class ShowTitles
         If DecodeEnd < 0 Then Return FromText
         DecodeEnd = DecodeEnd + (PartLength2 + 1)
         ' We have some characters that we want to decode
-        '022: Find out which character set we are using
+        ' Find out which character set we are using
         CharSet = FromText.Substring(DecodeStart + 2, PartLength - DecodeStart - 2)
-        ' 021: If no char set is specified then we should default to ascii
+        ' If no char set is specified then we should default to ascii
         If CharSet.Trim = "" Then CharSet = "US-ASCII"
-        '030: fine, so now, in PartLength [plus 1] byte we have a Q or B or something that determines
-        '031: what type of decoding we're looking at (B = base64, Q = quoted ASCII)
+        ' fine, so now, in PartLength [plus 1] byte we have a Q or B or something that determines
+        ' what type of decoding we're looking at (B = base64, Q = quoted ASCII)
         ReDim BytesOut(0)
         Select Case FromText.Substring(PartLength + 1, 1).ToUpper
             Case "Q"
                 ' If the character is = then the following 2 hex digits denote the byte value
                 ' Underscores are a substitute for spaces.
-                PotentiallyQS = FromText.Substring(PartLength2 + 1, DecodeEnd - PartLength2 - 1)
-                ReDim BytesOut(PotentiallyQS.Length)
-                QSout = 0
-                For QSBytes = 0 To PotentiallyQS.Length - 1
+                EncodedText = FromText.Substring(PartLength2 + 1, DecodeEnd - PartLength2 - 1)
+                ReDim BytesOut(EncodedText.Length)
+                BytesOutCount = 0
+                For EncodedIndex = 0 To EncodedText.Length - 1
                     ' Checks to ensure that the length doesn't exceed the bytes.
-                    If PotentiallyQS.Substring(QSBytes, 1) = "=" And (QSBytes + 2) < PotentiallyQS.Length Then
+                    If EncodedText.Substring(EncodedIndex, 1) = "=" And (EncodedIndex + 2) < EncodedText.Length Then
                         Try
-                            BytesOut(QSout) = Convert.ToByte(PotentiallyQS.Substring(QSBytes + 1, 2), 16)
+                            BytesOut(BytesOutCount) = Convert.ToByte(EncodedText.Substring(EncodedIndex + 1, 2), 16)
                         Catch ex As Exception
                             Return FromText
                         End Try
-                        QSBytes = QSBytes + 2
-                    ElseIf PotentiallyQS.Substring(QSBytes, 1) = "_" Then
+                        EncodedIndex = EncodedIndex + 2
+                    ElseIf EncodedText.Substring(EncodedIndex, 1) = "_" Then
                         ' if the string contains an underscore, keep it as a space
-                        BytesOut(QSout) = 32
+                        BytesOut(BytesOutCount) = 32
                     Else
-                        BytesOut(QSout) = Asc(PotentiallyQS.Substring(QSBytes, 1))
+                        BytesOut(BytesOutCount) = Asc(EncodedText.Substring(EncodedIndex, 1))
                     End If
-                    QSout = QSout + 1
-                Next QSBytes
-                ReDim Preserve BytesOut(QSout - 1)
+                    BytesOutCount = BytesOutCount + 1
+                Next EncodedIndex
+                ReDim Preserve BytesOut(BytesOutCount - 1)
             Case "B"
                 Try
                     BytesOut = System.Convert.FromBase64String(FromText.Substring(PartLength2 + 1, DecodeEnd - PartLength2 - 1))
