@@ -374,8 +374,7 @@ Public Class ShowTitles
                 ' the bytes. This treats each character of Body as one byte.
                 charactersInArray(i) = Asc(message.Body.Substring(i, 1))
             Next i
-            Dim plaintext As String = message.BodyEncoding.GetString(charactersInArray)
-            Return plaintext
+            Return message.BodyEncoding.GetString(charactersInArray)
         ElseIf message.Entities.Count = 0 Then
             Return ""
         Else
@@ -491,8 +490,7 @@ Public Class ShowTitles
         Try
             ' GetEncoding throws for a charset name it does not know, and the whole text is then
             ' returned undecoded.
-            Dim charEncoding As Encoding = Encoding.GetEncoding(CharSet)
-            DecodedText = charEncoding.GetString(BytesOut)
+            DecodedText = Encoding.GetEncoding(CharSet).GetString(BytesOut)
         Catch ex As Exception
             Return FromText
         End Try
