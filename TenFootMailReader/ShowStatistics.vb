@@ -129,11 +129,11 @@ Public Class ShowStatistics
             Application.DoEvents()
 
             pop3Client = New Pop3.Pop3MimeClient(mAddress, mPort, UseSSL, Id, Password)
-            CType(pop3Client, Pop3.Pop3MailClient).ReadTimeout = tfbSettings.GetIntegerSetting("pop3Timeout", 60000)
-            CType(pop3Client, Pop3.Pop3MailClient).IsAutoReconnect = True
+            pop3Client.ReadTimeout = tfbSettings.GetIntegerSetting("pop3Timeout", 60000)
+            pop3Client.IsAutoReconnect = True
 
             Try
-                CType(pop3Client, Pop3.Pop3MailClient).Connect()
+                pop3Client.Connect()
             Catch er As System.Exception
                 labStatistics.Text = mTitle & vbCrLf & vbCrLf & RegionaliseText("showStatistics2", "Problem connecting") + ":" & vbCrLf & er.Message
                 ' Exiting here skips clearing firstActivation, so the next activation retries the
@@ -142,7 +142,7 @@ Public Class ShowStatistics
             End Try
 
             Try
-                CType(pop3Client, Pop3.Pop3MailClient).GetMailboxStats(numberOfMailsInMailbox, mailboxSize)
+                pop3Client.GetMailboxStats(numberOfMailsInMailbox, mailboxSize)
             Catch er As System.Exception
                 labStatistics.Text = mTitle & vbCrLf & vbCrLf & RegionaliseText("showStatistics3", "Problem retrieving statistics") + ":" & vbCrLf & er.Message
                 Exit Sub
@@ -256,8 +256,8 @@ Public Class ShowStatistics
                 pop3Client.GetEmail(i, mailMessage(i - 1))
             Catch mailRead As Exception
                 Try
-                    CType(pop3Client, Pop3.Pop3MailClient).Disconnect()
-                    CType(pop3Client, Pop3.Pop3MailClient).Connect()
+                    pop3Client.Disconnect()
+                    pop3Client.Connect()
                 Catch er As System.Exception
                     'Do nothing but carry on
                 End Try
@@ -265,7 +265,7 @@ Public Class ShowStatistics
             numberOfEmailsAlreadyRead += 1
             Try
                 ' If the size query fails, the running total simply skips that message.
-                sizeOfEmailsAlreadyRead += CType(pop3Client, Pop3.Pop3MailClient).GetEmailSize(i)
+                sizeOfEmailsAlreadyRead += pop3Client.GetEmailSize(i)
             Catch er As System.Exception
                 'Do nothing but carry on
             End Try
@@ -311,7 +311,7 @@ Public Class ShowStatistics
         ' A disconnect failure, for example when the connection was never made, is ignored so the
         ' dialog always closes.
         Try
-            CType(pop3Client, Pop3.Pop3MailClient).Disconnect()
+            pop3Client.Disconnect()
         Catch er As System.Exception
             'Do nothing but carry on
         End Try
