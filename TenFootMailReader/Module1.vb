@@ -32,8 +32,8 @@ Friend Module Module1
         If helpString = "" Then
             Exit Sub
         End If
-        Dim hf As New Help()
-        With hf
+        Dim helpForm As New Help()
+        With helpForm
             .HelpText = helpString
             .ShowDialog()
             .Dispose()
