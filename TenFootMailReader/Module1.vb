@@ -47,29 +47,29 @@ Friend Module Module1
 
         Try
             Dim passwordBytes(Len(password)) As Byte  '(the +1 implied by the brackets here is necessary)
-            Dim passwordHasher As New System.Text.ASCIIEncoding
-            Dim passwordEncryptedBytes() As Byte
+            Dim ascii As New System.Text.ASCIIEncoding
+            Dim passwordHash() As Byte
 
-            passwordHasher.GetBytes(password, 0, password.Length, passwordBytes, 0)
+            ascii.GetBytes(password, 0, password.Length, passwordBytes, 0)
 
             'For the encryption we use a SHA1 hash of the password
-            Dim sp As New System.Security.Cryptography.SHA1CryptoServiceProvider
-            passwordEncryptedBytes = sp.ComputeHash(passwordBytes)
+            Dim sha1 As New System.Security.Cryptography.SHA1CryptoServiceProvider
+            passwordHash = sha1.ComputeHash(passwordBytes)
             Dim keyBytes(15) As Byte
             Dim vectorBytes(7) As Byte
             Dim i As Integer
 
             For i = 0 To 15
-                keyBytes(i) = passwordEncryptedBytes(i)
+                keyBytes(i) = passwordHash(i)
             Next i
 
             For i = 0 To 7
-                vectorBytes(i) = passwordEncryptedBytes(12 + i)
+                vectorBytes(i) = passwordHash(12 + i)
             Next i
 
             'We then convert the string to be encrypted to a Byte Array
             Dim utf As New System.Text.UTF8Encoding
-            Dim textEncryptedBytes() As Byte = utf.GetBytes(plainText)
+            Dim plainTextBytes() As Byte = utf.GetBytes(plainText)
 
             'Encrypt
             Dim encryptor As System.Security.Cryptography.ICryptoTransform = tdesProvider.CreateEncryptor(keyBytes, vectorBytes)
@@ -79,7 +79,7 @@ Friend Module Module1
             Dim csEncrypt As New System.Security.Cryptography.CryptoStream(msEncrypt, encryptor, System.Security.Cryptography.CryptoStreamMode.Write)
 
             'Write all data to the crypto stream and flush it.
-            csEncrypt.Write(textEncryptedBytes, 0, textEncryptedBytes.Length)
+            csEncrypt.Write(plainTextBytes, 0, plainTextBytes.Length)
             csEncrypt.FlushFinalBlock()
 
             'Now get the encrypted text back!
@@ -90,11 +90,11 @@ Friend Module Module1
             csEncrypt.Close()
 
             'And convert to a string for transmission
-            Dim temp As String = ""
+            Dim cipherDigits As String = ""
             For i = 0 To myBytes.Length - 1
-                temp &= Format(myBytes(i), "000")
+                cipherDigits &= Format(myBytes(i), "000")
             Next
-            ciphertext = temp
+            ciphertext = cipherDigits
             Return True
         Catch ex As Exception
             ciphertext = ex.Message
@@ -114,14 +114,14 @@ Friend Module Module1
                 Return False
             End If
             Dim passwordBytes(Len(password)) As Byte  '(the +1 implied by the brackets here is necessary)
-            Dim passwordHasher As New System.Text.ASCIIEncoding
-            Dim passwordEncryptedBytes() As Byte
+            Dim ascii As New System.Text.ASCIIEncoding
+            Dim passwordHash() As Byte
 
-            passwordHasher.GetBytes(password, 0, password.Length, passwordBytes, 0)
+            ascii.GetBytes(password, 0, password.Length, passwordBytes, 0)
 
             'For the decryption we use a SHA1 hash of the password
-            Dim sp As New System.Security.Cryptography.SHA1CryptoServiceProvider
-            passwordEncryptedBytes = sp.ComputeHash(passwordBytes)
+            Dim sha1 As New System.Security.Cryptography.SHA1CryptoServiceProvider
+            passwordHash = sha1.ComputeHash(passwordBytes)
 
             'For the keys
             Dim keyBytes(15) As Byte
@@ -129,11 +129,11 @@ Friend Module Module1
             Dim i As Integer
 
             For i = 0 To 15
-                keyBytes(i) = passwordEncryptedBytes(i)
+                keyBytes(i) = passwordHash(i)
             Next i
 
             For i = 0 To 7
-                vectorBytes(i) = passwordEncryptedBytes(12 + i)
+                vectorBytes(i) = passwordHash(12 + i)
             Next i
 
             ' Convert the ciphertext into a byte array.   
@@ -160,8 +160,7 @@ Friend Module Module1
             Dim myBytes(msDecrypt.Length - 1) As Byte
             msDecrypt.Read(myBytes, 0, msDecrypt.Length)
             csDecrypt.Close()
-            Dim utf2 As New System.Text.UTF8Encoding
-            plaintext = utf2.GetString(myBytes)
+            plaintext = utf.GetString(myBytes)
             Return True
         Catch ex As Exception
             plaintext = ex.Message
