@@ -256,7 +256,6 @@ Public Class Main
             End Select
         End If
 
-        Dim accountDetails As New ShowStatistics
         With My.Forms.ShowStatistics
             .Title = accounts(listEmailAccounts.SelectedIndex).Title
             .Address = accounts(listEmailAccounts.SelectedIndex).Address
@@ -851,7 +850,6 @@ Restart:
                     Throw New Exception("Problem decrypting the POP3 password.  Problem is: " & accounts(countAccounts).Password)
                 End If
             Else
-                Dim dummy As String = ""
                 If Not Decrypt(accountEncryptionPassword, accounts(countAccounts).EncryptionPassword, "jW0vQsPKK7na*l") Then
                     Throw New Exception("Problem decrypting the encryption password.  Problem is: " & accounts(countAccounts).EncryptionPassword)
                 End If
