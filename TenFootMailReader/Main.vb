@@ -950,7 +950,7 @@ Restart:
                                   & ControlChars.CrLf _
                                   & "The program will close when you click 'OK'.", _
                                   "Unexpected Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Catch typelibe As Exception
+        Catch loggingError As Exception
             MessageBox.Show("We are sorry, but an unexpected problem has occurred in the Ten Foot Mail Reader." & ControlChars.CrLf _
                             & ControlChars.CrLf _
                             & "Unfortunately we have also been unable to log the error." & ControlChars.CrLf _
@@ -959,7 +959,7 @@ Restart:
                             & ControlChars.CrLf _
                             & "Original error:" & ControlChars.CrLf & UIMessage _
                             & ControlChars.CrLf _
-                            & "Logging error:" & ControlChars.CrLf & typelibe.Message _
+                            & "Logging error:" & ControlChars.CrLf & loggingError.Message _
                             & ControlChars.CrLf _
                             & ControlChars.CrLf _
                             & "The program will close when you click 'OK'.", _
