@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports System.Windows.Forms
 Imports TenFootClasses
-Imports Pop3MimeClient.Pop3MimeClient
+Imports Pop3
 
 Public Class Main
     Private initialStatusLabelFont As Font
@@ -231,7 +231,7 @@ Public Class Main
 
         If Not validAuthentication Then
             Dim getPassword As New FormEntry
-            getPassword.FormElelementName = "authenticate"
+            getPassword.FormElementName = "authenticate"
             getPassword.FormValue = ""
             getPassword.ShowDialog()
             Select Case getPassword.FormValue
@@ -256,7 +256,6 @@ Public Class Main
             End Select
         End If
 
-        Dim accountDetails As New ShowStatistics
         With My.Forms.ShowStatistics
             .Title = accounts(listEmailAccounts.SelectedIndex).Title
             .Address = accounts(listEmailAccounts.SelectedIndex).Address
@@ -361,7 +360,7 @@ RedoTitle:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "title"
+            userEntry.FormElementName = "title"
             userEntry.FormValue = AccountTitle
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -403,7 +402,7 @@ RedoAddress:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "address"
+            userEntry.FormElementName = "address"
             userEntry.FormValue = AccountAddress
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -430,7 +429,7 @@ RedoId:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "id"
+            userEntry.FormElementName = "id"
             userEntry.FormValue = AccountId
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -464,7 +463,7 @@ RedoPassword:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "password"
+            userEntry.FormElementName = "password"
             userEntry.FormValue = AccountPassword
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -491,7 +490,7 @@ RedoSSL:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "useSSL"
+            userEntry.FormElementName = "useSSL"
             If AccountUseSSL Then
                 userEntry.FormValue = "Y"
             Else
@@ -532,7 +531,7 @@ RedoPort:
             ElseIf Not AccountUseSSL AndAlso AccountPort = 0 Then
                 AccountPort = 110
             End If
-            userEntry.FormElelementName = "port"
+            userEntry.FormElementName = "port"
             userEntry.FormValue = AccountPort.ToString
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim
@@ -564,7 +563,7 @@ RedoPort:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "protectionPassword"
+            userEntry.FormElementName = "protectionPassword"
             userEntry.FormValue = AccountEncryptionPassword
             userEntry.ShowDialog()
 
@@ -616,7 +615,7 @@ Restart:
         userEntry = New FormEntry
         userEntry.ErrorMessage = ""
         Do Until userEntry Is Nothing
-            userEntry.FormElelementName = "changeAccount"
+            userEntry.FormElementName = "changeAccount"
             userEntry.FormValue = "Y"
             userEntry.ShowDialog()
             userEntry.FormValue = userEntry.FormValue.Trim.ToUpper
@@ -662,7 +661,7 @@ Restart:
             If existingAuthentication = "" Then
                 ' need to authenticate first
                 userEntry = New FormEntry
-                userEntry.FormElelementName = "authenticate"
+                userEntry.FormElementName = "authenticate"
                 userEntry.FormValue = ""
                 userEntry.ShowDialog()
                 Select Case userEntry.FormValue
@@ -851,7 +850,6 @@ Restart:
                     Throw New Exception("Problem decrypting the POP3 password.  Problem is: " & accounts(countAccounts).Password)
                 End If
             Else
-                Dim dummy As String = ""
                 If Not Decrypt(accountEncryptionPassword, accounts(countAccounts).EncryptionPassword, "jW0vQsPKK7na*l") Then
                     Throw New Exception("Problem decrypting the encryption password.  Problem is: " & accounts(countAccounts).EncryptionPassword)
                 End If
@@ -952,7 +950,7 @@ Restart:
                                   & ControlChars.CrLf _
                                   & "The program will close when you click 'OK'.", _
                                   "Unexpected Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Catch typelibe As Exception
+        Catch loggingError As Exception
             MessageBox.Show("We are sorry, but an unexpected problem has occurred in the Ten Foot Mail Reader." & ControlChars.CrLf _
                             & ControlChars.CrLf _
                             & "Unfortunately we have also been unable to log the error." & ControlChars.CrLf _
@@ -961,7 +959,7 @@ Restart:
                             & ControlChars.CrLf _
                             & "Original error:" & ControlChars.CrLf & UIMessage _
                             & ControlChars.CrLf _
-                            & "Logging error:" & ControlChars.CrLf & typelibe.Message _
+                            & "Logging error:" & ControlChars.CrLf & loggingError.Message _
                             & ControlChars.CrLf _
                             & ControlChars.CrLf _
                             & "The program will close when you click 'OK'.", _
